@@ -1,0 +1,53 @@
+Partial Class frmPrincipal
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents grteclado As System.Windows.Forms.GroupBox
+    Friend WithEvents ToolStrip2 As System.Windows.Forms.ToolStrip
+    Friend WithEvents toolRetencao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Toolregistrar_ligacao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Toolapoiosupervisor As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolPausaProdutiva As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Toolcaptura As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents toolGancho As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tooldesligar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolAtendimentos As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolAgendaInterna As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolConferencia As System.Windows.Forms.ToolStripButton
+    Friend WithEvents grmsg As System.Windows.Forms.GroupBox
+    Friend WithEvents lbldata As System.Windows.Forms.Label
+    Friend WithEvents lblgrupo As System.Windows.Forms.Label
+    Friend WithEvents grferramenta As System.Windows.Forms.GroupBox
+    Friend WithEvents btnsinalizacao As System.Windows.Forms.Button
+    Friend WithEvents btnsenha As System.Windows.Forms.Button
+    Friend WithEvents btnconfiguracao As System.Windows.Forms.Button
+    Friend WithEvents btnsair As System.Windows.Forms.Button
+    Friend WithEvents gropcoes As System.Windows.Forms.GroupBox
+    Friend WithEvents btnInformacao As System.Windows.Forms.Button
+    Friend WithEvents btnajuda As System.Windows.Forms.Button
+    Friend WithEvents btnabandonadas As System.Windows.Forms.Button
+    Friend WithEvents grtelefone As System.Windows.Forms.GroupBox
+    Friend WithEvents txtAssinante As System.Windows.Forms.TextBox
+    Friend WithEvents lblCodAtendimento As System.Windows.Forms.Label
+    Friend WithEvents lbltelefone1 As System.Windows.Forms.Label
+    Friend WithEvents lblatendimento As System.Windows.Forms.Label
+    Friend WithEvents lblservico0 As System.Windows.Forms.Label
+    Friend WithEvents lblnome1 As System.Windows.Forms.Label
+    Friend WithEvents lblServico As System.Windows.Forms.Label
+    Friend WithEvents txtnome As System.Windows.Forms.TextBox
+    Friend WithEvents grestadoramal As System.Windows.Forms.GroupBox
+    Friend WithEvents lblLigEspera As System.Windows.Forms.Label
+    Friend WithEvents lblTempoEspera As System.Windows.Forms.Label
+    Friend WithEvents lblEstadoAgente As System.Windows.Forms.Label
+    Friend WithEvents lblTempo As System.Windows.Forms.Label
+    Friend WithEvents lblTempoEstado As System.Windows.Forms.Label
+    Friend WithEvents lblMensagem As System.Windows.Forms.Label
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents lblversao1 As System.Windows.Forms.Label
+    Friend WithEvents TimerRelogio As System.Windows.Forms.Timer
+    Friend WithEvents txtTelefone As System.Windows.Forms.TextBox
+    Friend WithEvents tmrBeep As System.Windows.Forms.Timer
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents tmrEspera As System.Windows.Forms.Timer
+End Class
