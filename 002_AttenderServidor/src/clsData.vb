@@ -1867,7 +1867,7 @@ Public Class clsData
 
     End Function
 
-    Public Sub AtualizaRegistroChamada(ByVal lngNumChamada As Integer, ByVal bolSaidaEspera As Boolean, ByVal bolAbandonada As Boolean, ByVal bolClienteDesligou As Boolean, ByVal bolFiltroDesligou As Boolean, ByVal bolAbortadaSistema As Boolean, ByVal bolNaoAtendida As Boolean, Optional ByVal bolCallBack As Boolean = False)
+    Public Sub AtualizaRegistroChamada(ByVal lngNumChamada As Integer, Optional ByVal bolSaidaEspera As Boolean = False, Optional ByVal bolAbandonada As Boolean = False, Optional ByVal bolClienteDesligou As Boolean = False, Optional ByVal bolFiltroDesligou As Boolean = False, Optional ByVal bolAbortadaSistema As Boolean = False, Optional ByVal bolNaoAtendida As Boolean = False, Optional ByVal bolCallBack As Boolean = False)
 
         Dim objParametro As New clsParametro
         Dim objLog As New clsLog

@@ -29,6 +29,9 @@ Partial Public Class clsDraravo
             PrivateEvent = 22
             BackInServiceEvent = 23
             OutOfServiceEvent = 24
+            InitiatedService = serviceInitiated
+            agentLoggedOn = AgentReady
+            agentLoggedOff = 25
         End Enum
         Public Enum ENUM_EVENTSPECIFICINFO
             callControlEvents = 0

@@ -51,7 +51,6 @@ Partial Public Class clsDraravo
             End Get
         End Property
 
-        Private SpecificInfo As New Dictionary(Of Integer, String)
         Private lprimaryOldCall As New ConnectionId
         Private lsecondaryOldCall As New ConnectionId
         Private lconferencingDevice As New DeviceId
@@ -847,6 +846,13 @@ Partial Public Class clsDraravo
         hold
         queued
         fail
+        connectionNull = null
+        connectionInitiated = initiate
+        connectionAlerting = alerting
+        connectionConnected = connect
+        connectionHeld = hold
+        connectionQueued = queued
+        connectionFailed = fail
     End Enum
 
     Enum ReqDeviceCategoryAsnEnum
@@ -864,6 +870,9 @@ Partial Public Class clsDraravo
         DISA
         VM
         RAMAL_FILA
+        GRUPO = ROUTEINGDEVICE
+        RAMAL = STATION
+        TRONCO = NETWORKINTERFACE
     End Enum
 
     Enum Enum_SystemStatus

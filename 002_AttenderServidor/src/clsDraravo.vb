@@ -420,7 +420,7 @@ Partial Public Class clsDraravo
                 ' 10:03:00 give 3, so the clear is sent. Resetting HoraEvento limits it to about
                 ' one clear per device every 3 minutes.
                 If DateDiff(DateInterval.Minute, d.HoraEvento, Now()) > 2 And d.estado <> EstadoRamal.CONNECTION_CLEARED And d.estado <> EstadoRamal.NORMAL Then
-                    Resultado = EnviaDadosCentral(ClearConnection(d.ramal))
+                    Resultado = EnviaDadosCentral(ClearConnection(d.ramal, ""))
                     d.HoraEvento = Now
                 End If
             End If

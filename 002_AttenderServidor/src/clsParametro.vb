@@ -268,7 +268,7 @@ Public Class clsParametro
     ''' Builds an ODBC-style string from the saved settings. A non-empty strSenha replaces the
     ''' stored password. No semicolon follows pwd, so anything appended must add one first.
     ''' </summary>
-    ReadOnly Property StringConexaoADO(Optional ByVal strSenha As String = "") As String
+    ReadOnly Property StringConexao(Optional ByVal strSenha As String = "") As String
         Get
             Dim str_conexao = "driver=" & DriverSQL & ";"
             str_conexao &= "server=" & ServidorSQL & ";"
@@ -280,6 +280,12 @@ Public Class clsParametro
                 str_conexao &= "pwd=" & SenhaSQL
             End If
             Return str_conexao
+        End Get
+    End Property
+
+    ReadOnly Property Item(ByVal strSenha As String) As String
+        Get
+            Return StringConexao(strSenha)
         End Get
     End Property
 

@@ -235,7 +235,7 @@ Partial Public Class clsServidor
                             ' GoTo leaves the search.
                             If colDispositivo(i7).ramal = Trim(daRamo.Item("ValorRoteamento").ToString) Then
 
-                                If colDispositivo(i7).estado = EstadoRamal.CONNECTION_CLEARED Then
+                                If colDispositivo(i7).estado = AttenderServidor.EstadoRamal.CONNECTION_CLEARED Then
 
                                     ' strRamal keeps the untrimmed value, while the comparison
                                     ' above used the trimmed one.
