@@ -276,7 +276,6 @@ Public Class ASN
       Dim Tot As Integer
 
       GC.Collect()
-      GC.WaitForFullGCComplete()
 
       ' FromHex returns Nothing for text with no hex tokens, so the content can be Nothing here.
       If IsNothing(lConteudo) Then Array.Resize(lConteudo, 0)

@@ -1,0 +1,24 @@
+#!/usr/bin/env bash
+# Builds everything and runs every test project under Mono (and a virtual display); prints
+# the totals as "N passed, N failed". Exits non-zero when a build or a test fails.
+set -e
+root=$(cd "$(dirname "$0")/.." && pwd)
+bash "$root/scripts/build.sh"
+export MONO_IOMAP=all
+passed=0; failed=0; status=0
+for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
+    bin="$root/$dir/bin/Debug/net48"
+    [ -d "$bin" ] || continue
+    dll=$(ls "$bin"/*.Tests.dll | head -1)
+    out=$(cd "$bin" && xvfb-run -a mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow 2>&1) || status=1
+    echo "$out" | grep -vE "^\s*$" | grep -E "\[FAIL\]|Total:|Assert|Expected|Actual|Exception|   at " | head -200 || true
+    line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -1)
+    total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
+    errs=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/')
+    fail=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
+    skip=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
+    [ -n "$total" ] || { total=0; fail=1; errs=0; skip=0; status=1; }
+    passed=$((passed + total - fail - errs - skip)); failed=$((failed + fail + errs))
+done
+echo "$passed passed, $failed failed"
+[ "$failed" = 0 ] && [ "$status" = 0 ]
