@@ -89,6 +89,8 @@ Module modchamadas
 
     End Sub
 End Module
+' Segunda copia de modChat: a de modChat.vb (mais completa) e a que entra no build.
+#If False Then
 ''' <summary>
 ''' Shared agent-status texts for the chat screen.
 ''' </summary>
@@ -122,6 +124,7 @@ Module modChat
     End Sub
 
 End Module
+#End If
 ''' <summary>
 ''' Shared texts for the login screen, its tooltips and its error messages.
 ''' </summary>

@@ -36,7 +36,7 @@ Public Class frmLogin
                             varCliente.DDDLocal = Trim(colPacote(4))
                             varCliente.OperadoraPadrao = Trim(colPacote(5))
                             varCliente.CaminhoGravacaoAudio = IIf(Trim(colPacote(6)) = "\", Trim(colPacote(6)), Trim(colPacote(6)))
-                            If Right(varCliente.CaminhoGravacaoAudio, 1) <> "\" Then varCliente.CaminhoGravacaoAudio = varCliente.CaminhoGravacaoAudio + "\"
+                            If Strings.Right(varCliente.CaminhoGravacaoAudio, 1) <> "\" Then varCliente.CaminhoGravacaoAudio = varCliente.CaminhoGravacaoAudio + "\"
                             varCliente.CaminhoGravacaoPadrao = varCliente.CaminhoGravacaoAudio
                             If varCliente.CaminhoGravacaoAudio.Length > 0 Then
                                 If Mid(varCliente.CaminhoGravacaoAudio, varCliente.CaminhoGravacaoAudio.Length) <> "\" Then varCliente.CaminhoGravacaoAudio = varCliente.CaminhoGravacaoAudio + "\"

@@ -126,7 +126,7 @@ Public Class frmMotivoPausa
         mdtmInicio = Now
         lsvMotivos.Items.Clear()
         For Each Motivo In varCliente.MotivoPausaProdutiva
-            lvl = lsvMotivos.Items.Add(Motivo.Cod, Motivo.Desc, "")
+            lvl = lsvMotivos.Items.Add(CStr(Motivo.Cod), Motivo.Desc, "")
             ' Tag keeps the reason code that cmdDiscar_Click sends through Val.
             lvl.Tag = Motivo.Cod
         Next

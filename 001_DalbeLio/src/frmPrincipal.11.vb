@@ -8,9 +8,11 @@ Partial Public Class frmPrincipal
     Delegate Sub delegateIntegracao(ByVal colPacote As Collection)
     Delegate Sub delegateTrata(ByVal colPacote As Collection)
 
+#If False Then ' CreateRoundRectRgn e a declaracao de frmPrincipal.vb
     <DllImport("Gdi32.dll", EntryPoint:="CreateRoundRectRgn")>
     Private Shared Function CreateRoundRectRgn(ByVal iLeft As Integer, ByVal iTop As Integer, ByVal iRight As Integer, ByVal iBottom As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer) As IntPtr
     End Function
+#End If
 
     Public Function WEB_VerificarPerdas(Optional ByVal booForce As Boolean = False) As String
 

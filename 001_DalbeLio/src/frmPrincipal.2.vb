@@ -139,7 +139,7 @@ Partial Class frmPrincipal
         '-------Ativar Porta de Integração-------
         If Parametros.TipoIntegracao = 0 Then
             If Parametros.PortaIntegracao > 0 Then
-                Dim serv As Object = New Net.Sockets.TcpListener(Net.IPAddress.Any, Parametros.PortaIntegracao)
+                Dim serv As Net.Sockets.TcpListener = New Net.Sockets.TcpListener(Net.IPAddress.Any, Parametros.PortaIntegracao)
                 Try
                     serv.Start()
                     serv.BeginAcceptSocket(AddressOf AcceptCallBackIntegracao, serv)

@@ -66,7 +66,7 @@ Partial Public Class frmPrincipal
                 ' for mono. Each path is quoted so folders with spaces still parse.
                 Call Shell("""" & Application.StartupPath & "\lame.exe"" -b 16 -m m """ & arq_wav & """ """ & arq_mp3 & """", AppWinStyle.Hide, True)
                 Me.Enabled = True
-                varCliente.GravacaoHabilitada = Me.FileSize(arq_mp3) ' GravacaoHabilitada recebe o tamanho do arquivo mp3 antes da movimentação
+                varCliente.GravacaoHabilitada = Me.get_FileSize(arq_mp3) ' GravacaoHabilitada recebe o tamanho do arquivo mp3 antes da movimentação
                 If AtivarLOG Then
                     If Parametros.Linux Then
                         LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => smb:" & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)

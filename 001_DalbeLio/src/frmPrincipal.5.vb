@@ -3,7 +3,9 @@ Imports System.Net.Sockets
 Partial Public Class frmPrincipal
     Inherits System.Windows.Forms.Form
 
+#If False Then ' AlertaGravacao e a propriedade de frmPrincipal.10.vb
     Public Property AlertaGravacao As String
+#End If
 
     ''' <summary>
     ''' E3: shows the recall message and passes the caller to the integration. Failures are logged

@@ -173,6 +173,34 @@ Module modPrincipal
         ictiLIN_OESP = 192
         ictiLIN_OREN = 193
         ictiLIN_ORSA = 194
+
+        'nomes usados por RecebePacoteEstadoRamal (frmPrincipal.4.vb)
+        LI = ictiLIN_LIVR
+        BL = ictiLIN_BLOQ
+        IOP = ictiLIN_INOP
+        INA = ictiLIN_INAP
+        D_INT = ictiLIN_DSCI
+        D_EXT = ictiLIN_DSCE
+        C_INT = ictiLIN_CINT
+        C_EXT = ictiLIN_CEXT
+        C_CONS_INT = ictiLIN_CCIN
+        C_CONS_EXT = ictiLIN_CCEX
+        ORIG_IN = ictiLIN_RINT
+        ORIG_EXT_ORENP = ictiLIN_RENT
+        ORIG_EXT_ORSYP = ictiLIN_RSAI
+        O_CONS_IN = ictiLIN_RCIN
+        O_CONS_EXT = ictiLIN_RCEX
+        OC_INT = ictiLIN_OINT
+        OC_EXT_ORENP = ictiLIN_OENT
+        OC_EXT_ORSYP = ictiLIN_OSAI
+        OC_CONS_INT = ictiLIN_OCIN
+        OC_CONS_EXT = ictiLIN_OCEX
+        OC_CONF_INT = ictiLIN_OCFI
+        OC_CONF_EXT = ictiLIN_OCFE
+        ESPERA_ORIG_IN_ENVIADO = ictiLIN_OREN
+        ESPERA_ORIG_IN_RECEBIDO = ictiLIN_ORSA
+        RETIDO_OGM = ictiLIN_ESPE
+        TENTE_NOVAMENTE = ictiLIN_RREC
     End Enum
 
     ''' <summary>
@@ -248,6 +276,14 @@ Module modPrincipal
         Dim GravacaoHabilitada As Boolean
         Dim GravacaoIniciada As Boolean
 
+        ''' <summary>
+        ''' Codigo do idioma ("pt-BR", "en-US", "es-ES") lido por IdomaChat: o da cultura da maquina.
+        ''' </summary>
+        ReadOnly Property Idoma As String
+            Get
+                Return System.Globalization.CultureInfo.CurrentCulture.Name
+            End Get
+        End Property
     End Structure
 
     ''' <summary>
