@@ -27,6 +27,6 @@ runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472)
 for dir in 002_AttenderServidor/src/bin/Debug/net48 002_AttenderServidor/tests/bin/Debug/net48 \
            001_DalbeLio/src/bin/Debug/net48 001_DalbeLio/tests/bin/Debug/net48; do
     [ -d "$dir" ] || continue
-    cp "$native"/*.so "$dir/"
+    cp "$native"/* "$dir/"
     case $dir in */tests/*) cp "$runner"/* "$dir/" ;; esac
 done

@@ -1,0 +1,34 @@
+''' <summary>
+''' C9 / C13: the recorder (clsMixer, through MCI) and the settings screen's device list, against
+''' the sound card the machine offers.
+''' </summary>
+Public Class SoundCardTests
+
+    <Fact>
+    Public Sub MciRecordingIsSavedAsWaveOfTheFormatSetAndTheTimeRecorded()
+        Dim wav As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "teste_mci.wav")
+        File.Delete(wav)
+        Dim mixer As New clsMixer
+        mixer.RecordWave(0)
+        Threading.Thread.Sleep(1000)
+        mixer.SaveWave("teste_mci.wav", 0)
+        mixer.CloseWave(0)
+
+        Dim dados As Byte() = File.ReadAllBytes(wav)
+        Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(dados, 0, 4))
+        Assert.Equal(1, BitConverter.ToInt16(dados, 22))        ' mono
+        Assert.Equal(11025, BitConverter.ToInt32(dados, 24))    ' samples per second
+        Assert.Equal(8, BitConverter.ToInt16(dados, 34))        ' bits per sample
+        Dim segundos As Double = BitConverter.ToInt32(dados, 40) / 11025
+        Assert.InRange(segundos, 0.9, 2.0)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceListOffersTheInputDevice()
+        Dim combo As New System.Windows.Forms.ComboBox
+        Dim parametros As New clsParametros
+        parametros.ListDevice(combo)
+        Assert.Equal(1, combo.Items.Count)
+    End Sub
+
+End Class
