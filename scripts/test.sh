@@ -4,13 +4,14 @@
 set -e
 root=$(cd "$(dirname "$0")/.." && pwd)
 bash "$root/scripts/build.sh"
+bash "$root/scripts/db.sh" reset
 export MONO_IOMAP=all
 passed=0; failed=0; status=0
 for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
     bin="$root/$dir/bin/Debug/net48"
     [ -d "$bin" ] || continue
     dll=$(ls "$bin"/*.Tests.dll | head -1)
-    out=$(cd "$bin" && xvfb-run -a mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow 2>&1) || status=1
+    out=$(cd "$bin" && xvfb-run -a mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow -parallel none 2>&1) || status=1
     echo "$out" | grep -vE "^\s*$" | grep -E "\[FAIL\]|Total:|Assert|Expected|Actual|Exception|   at " | head -200 || true
     line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -1)
     total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')

@@ -2,7 +2,10 @@
  * GetPrivateProfileString / WritePrivateProfileString work on real INI files ([section] and
  * key=value lines), as both programs keep their settings and the client its call history there.
  * RtlMoveMemory, GlobalAlloc, GlobalLock and GlobalFree are plain memory calls for clsMixer.
- * Mono marshals the VB "Declare Auto" strings as UTF-8 char* here. */
+ * Mono marshals the VB "Declare Auto" strings as UTF-8 char* here, and copies each one back into
+ * the caller's variable (VB's ByVal String in a Declare) reading as many bytes as the string had
+ * characters: copied_back() leaves those bytes plain ASCII, so a value with accents can't break
+ * that copy (the caller's copy is a local it doesn't read again). */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -16,6 +19,10 @@ static char *trim(char *s) {
     e = s + strlen(s);
     while (e > s && isspace((unsigned char)e[-1])) *--e = 0;
     return s;
+}
+
+static void copied_back(const char *s) {
+    for (unsigned char *p = (unsigned char *)s; p && *p; p++) if (*p >= 0x80) *p = '?';
 }
 
 static void copy_out(char *out, int size, const char *value) {
@@ -42,12 +49,14 @@ int GetPrivateProfileString(const char *section, const char *key, const char *de
             if (key && strcasecmp(trim(l), key) == 0) {
                 fclose(f);
                 copy_out(out, size, trim(eq + 1));
+                copied_back(section); copied_back(key); copied_back(def); copied_back(file);
                 return (int)strlen(out);
             }
         }
         fclose(f);
     }
     copy_out(out, size, def);
+    copied_back(section); copied_back(key); copied_back(def); copied_back(file);
     return (int)strlen(out);
 }
 
@@ -111,11 +120,11 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
     }
 write:
     f = fopen(file, "w");
-    if (!f) { free(text); return 0; }
-    if (text) fputs(text, f);
-    fclose(f);
+    if (f && text) fputs(text, f);
+    if (f) fclose(f);
     free(text);
-    return 1;
+    copied_back(section); copied_back(key); copied_back(value); copied_back(file);
+    return f != NULL;
 }
 
 void RtlMoveMemory(void *dest, const void *src, size_t n) { memmove(dest, src, n); }

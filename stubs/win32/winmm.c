@@ -94,10 +94,13 @@ static int save_wav(recorder *r, const char *path) {
     return 0;
 }
 
-int64_t mciSendStringA(const char *command, char *ret, int64_t retlen, int64_t callback) {
+/* the command string is copied back into the caller's variable by Mono, as many bytes as it had
+ * characters: that copy must read plain ASCII (see kernel32.c) */
+int64_t mciSendStringA(char *command, char *ret, int64_t retlen, int64_t callback) {
     char buf[4096], *tok[64], *save = NULL; int n = 0;
     if (!command) return MCIERR_UNRECOGNIZED_COMMAND;
     snprintf(buf, sizeof buf, "%s", command);
+    for (unsigned char *p = (unsigned char *)command; *p; p++) if (*p >= 0x80) *p = '?';
     /* split on spaces, keeping a "quoted path" as one word */
     for (char *p = buf; *p && n < 63;) {
         while (*p == ' ') p++;
