@@ -14,8 +14,8 @@ sql() { mariadb --no-defaults --socket="$sock" -uroot "$@"; }
 
 load() {
     sql -e "DROP DATABASE IF EXISTS attender; CREATE DATABASE attender CHARACTER SET utf8mb4;
-            CREATE USER IF NOT EXISTS 'attender'@'127.0.0.1' IDENTIFIED BY 'cti2026';
-            CREATE USER IF NOT EXISTS 'attender'@'localhost' IDENTIFIED BY 'cti2026';
+            CREATE OR REPLACE USER 'attender'@'127.0.0.1' IDENTIFIED BY 'ctiadmin';
+            CREATE OR REPLACE USER 'attender'@'localhost' IDENTIFIED BY 'ctiadmin';
             GRANT ALL ON attender.* TO 'attender'@'127.0.0.1'; GRANT ALL ON attender.* TO 'attender'@'localhost';"
     for f in "$root"/002_AttenderServidor/sql/*.sql; do sql attender < "$f"; done
 }

@@ -181,10 +181,10 @@ Partial Public Class clsDraravo
 
         Diretorio = System.Reflection.Assembly.GetEntryAssembly.Location
 
-        ' Cut the path after its last backslash, keeping the backslash, so the log sits beside the
+        ' Cut the path after its last separator, keeping it, so the log sits beside the
         ' executable; one file per day, named from ddMMyy.
         For i = Len(Diretorio) To 1 Step -1
-            If Mid(Diretorio, i, 1) = "\" Then
+            If Mid(Diretorio, i, 1) = IO.Path.DirectorySeparatorChar Then
                 Diretorio = Mid(Diretorio, 1, i)
                 Exit For
             End If

@@ -125,12 +125,12 @@ Public Class clsLog
     End Sub
 
     ''' <summary>
-    ''' Keeps the path up to and including the last backslash, so C:\App\Srv.exe becomes C:\App\.
+    ''' Keeps the path up to and including the last separator, so C:\App\Srv.exe becomes C:\App\.
     ''' </summary>
     Sub New()
         nome_arquivo = Reflection.Assembly.GetEntryAssembly().Location()
         For i As Integer = Len(nome_arquivo) To 1 Step -1
-            If Mid(nome_arquivo, i, 1) = "\" Then
+            If Mid(nome_arquivo, i, 1) = IO.Path.DirectorySeparatorChar Then
                 nome_arquivo = Mid(nome_arquivo, 1, i)
                 Exit For
             End If

@@ -11,7 +11,7 @@ Friend Module Banco
         parametro.ServidorSQL = "127.0.0.1;Port=14330"
         parametro.BancoSQL = "attender"
         parametro.UsuarioSQL = "attender"
-        parametro.SenhaSQL = "cti2026"
+        parametro.SenhaSQL = "ctiadmin"
     End Sub
 
     Public Function Executa(ByVal sql As String) As Object

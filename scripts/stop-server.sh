@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Stops the server started by scripts/start-server.sh (the service's OnStop ends its loop and logs
+# it), then the exchange stand-in. The database keeps running (scripts/db.sh stop).
+root=$(cd "$(dirname "$0")/.." && pwd)
+run="$root/.build/run"
+if [ -f "$run/server.lock" ]; then
+    pid=$(cat "$run/server.lock")
+    kill -TERM "$pid" 2> /dev/null
+    for _ in $(seq 1 40); do kill -0 "$pid" 2> /dev/null || break; sleep 0.25; done
+    rm -f "$run/server.lock"
+fi
+[ -f "$run/pabx.pid" ] && kill "$(cat "$run/pabx.pid")" 2> /dev/null
+rm -f "$run/pabx.pid"
+exit 0
