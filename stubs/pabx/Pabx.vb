@@ -12,7 +12,7 @@
 '     liga <number> <extension>     an outside call on the trunk rings an extension
 '     fila <number> <device>        an outside call on the trunk is queued to a routing device
 '     atende <extension|number>     the party answers its ringing call
-'     desliga <extension|number>    the party hangs up
+'     desliga <extension|number>    the party hangs up (the call ends)
 '     chamadas                      lists the calls
 ' Usage: mono Pabx.exe <port> [<control port>]
 Module Central
@@ -363,8 +363,15 @@ Module Central
     Private Function Desliga(ByVal quem As String, ByVal id As Integer, Optional ByVal soConfere As Boolean = False) As Boolean
         Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) (id < 0 OrElse x.Id = id) AndAlso x.Parte(quem) IsNot Nothing AndAlso x.Parte(quem).Estado <> 4 AndAlso x.Estacionador <> quem)
         If c Is Nothing Or soConfere Then Return c IsNot Nothing
+        ' connectionCleared: the party that hangs up, and trunks and routing devices, are cleared
+        ' (null); an extension left on the line hears the tone of a failed connection (fail).
         For Each p As Parte In c.Partes
-            Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(0), Causa(48))   ' connectionCleared
+            Dim d As Dispositivo = Achar(p.Nome)
+            If p.Nome = quem OrElse d Is Nothing OrElse Not (d.Tipo = 0 Or d.Tipo = 7 Or d.Tipo = 11) Then
+                Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(0), Causa(48))
+            Else
+                Evento(p.Nome, &HA2, Con(c.Id, quem), Disp(&H63, quem), Estado(6), Causa(48))
+            End If
         Next
         Chamadas.Remove(c)
         Return True
