@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Installs what building, running and testing need (Debian packages; run as root). Idempotent.
 set -e
-PKGS="mono-complete libgdiplus xvfb xauth mariadb-server odbc-mariadb unixodbc lame gcc"
+PKGS="mono-complete mono-runtime-boehm libgdiplus xvfb xauth mariadb-server odbc-mariadb unixodbc lame gcc"
 missing=""
 for p in $PKGS; do
     dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"

@@ -40,6 +40,8 @@ INI
 fi
 cd "$bin"
 export MONO_IOMAP=all
+# the server keys its agent sockets by hash code: the non-moving collector keeps those unique
+export MONO_ENV_OPTIONS=--gc=boehm
 mono-service -l:"$run/server.lock" -d:"$bin" AttenderServidor.exe
 for _ in $(seq 1 60); do (exec 3<>/dev/tcp/127.0.0.1/5000) 2> /dev/null && break; sleep 0.5; done
 echo "server started (agents on 127.0.0.1:5000)"

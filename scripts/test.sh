@@ -6,6 +6,9 @@ root=$(cd "$(dirname "$0")/.." && pwd)
 bash "$root/scripts/build.sh"
 bash "$root/scripts/db.sh" reset
 export MONO_IOMAP=all
+# Mono's moving collector reuses an object's hash code for a new object once the first has moved;
+# the server keys its agent sockets by hash code, so it runs on the non-moving collector.
+export MONO_ENV_OPTIONS=--gc=boehm
 passed=0; failed=0; status=0
 for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
     bin="$root/$dir/bin/Debug/net48"

@@ -5,7 +5,11 @@ Imports System.Data.Odbc
 ''' started by scripts/db.sh, through the SQL Server stand-in, and runs a test's own SQL there.
 ''' </summary>
 Friend Module Banco
+    Private preparado As Boolean
+
     Public Sub Prepara()
+        If preparado Then Exit Sub
+        preparado = True
         Dim parametro As New clsParametro
         parametro.DriverSQL = "{MariaDB Unicode}"
         parametro.ServidorSQL = "127.0.0.1;Port=14330"

@@ -8,14 +8,18 @@ Public Class SettingsTests
     Public Sub SettingWrittenIsReadBackAndTheConnectionStringFollowsIt()
         Dim ini As String = IO.Path.ChangeExtension(Reflection.Assembly.GetEntryAssembly().Location, "ini")
         Dim parametro As New clsParametro
-        parametro.PhoenixPortaTCP = 5100
-        parametro.ServidorSQL = "127.0.0.1,14330"
-
-        Dim lido As New clsParametro
-        Assert.Equal(5100, lido.PhoenixPortaTCP)
-        Assert.Contains("ServidorSQL=127.0.0.1,14330", IO.File.ReadAllText(ini))
-        Assert.Contains("server=127.0.0.1,14330;", lido.StringConexao)
-        Assert.Equal(lido.StringConexao, lido.Item(""))
+        Banco.Prepara()
+        parametro.QtdeFila = 25
+        parametro.BancoSQL = "outro"
+        Try
+            Dim lido As New clsParametro
+            Assert.Equal(25, lido.QtdeFila)
+            Assert.Contains("BancoSQL=outro", IO.File.ReadAllText(ini))
+            Assert.Contains("database=outro;", lido.StringConexao)
+            Assert.Equal(lido.StringConexao, lido.Item(""))
+        Finally
+            parametro.BancoSQL = "attender"
+        End Try
     End Sub
 
 End Class

@@ -12,6 +12,7 @@
 #include <strings.h>
 #include <ctype.h>
 #include <stdint.h>
+#include <unistd.h>
 
 static char *trim(char *s) {
     char *e;
@@ -119,9 +120,14 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
         snprintf(add, sizeof add, "%s=%s\n", key, value); APPEND(add);
     }
 write:
-    f = fopen(file, "w");
-    if (f && text) fputs(text, f);
-    if (f) fclose(f);
+    {
+        /* written beside and renamed over: a reader never sees a half-written file */
+        char temp[4200];
+        snprintf(temp, sizeof temp, "%s.%d.tmp", file, (int)getpid());
+        f = fopen(temp, "w");
+        if (f && text) fputs(text, f);
+        if (f) { fclose(f); if (rename(temp, file) != 0) { remove(temp); f = NULL; } }
+    }
     free(text);
     copied_back(section); copied_back(key); copied_back(value); copied_back(file);
     return f != NULL;

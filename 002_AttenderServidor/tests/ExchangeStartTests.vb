@@ -1,0 +1,33 @@
+''' <summary>
+''' S1 / J5: the server's start against the exchange stand-in, and a call carried through the
+''' link into the device states (clsDraravo's own requests and event decoding).
+''' </summary>
+Public Class ExchangeStartTests
+    Public Sub New()
+        ServidorDeTeste.Inicia()
+    End Sub
+
+    <Fact>
+    Public Sub StartAssociatesListsAndMonitorsEveryDevice()
+        Assert.Equal(ReqDeviceCategoryAsnEnum.STATION, Dispositivo("201").categoria)
+        Assert.Equal(ReqDeviceCategoryAsnEnum.NETWORKINTERFACE, Dispositivo("10").categoria)
+        Assert.Equal(ReqDeviceCategoryAsnEnum.ROUTEINGDEVICE, Dispositivo("4000").categoria)
+        Assert.Equal(1, Dispositivo("4000").CodServico)
+        For Each ramal As String In New String() {"201", "202", "203", "10", "4000"}
+            Assert.NotEqual("", Dispositivo(ramal).crossref)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub InternalCallRingsAnswersAndClears()
+        Dim cti As clsDraravo = Dispositivo("202").CTI
+        cti.EnviaDadosCentral(cti.MakeCall("202", "203"))
+        Assert.True(Aguarda(Function() Dispositivo("203").estado = EstadoRamal.RING And Dispositivo("202").estado = EstadoRamal.CHAMANDO))
+
+        Assert.Equal("ok", Central("atende 203"))
+        Assert.True(Aguarda(Function() Dispositivo("203").estado = EstadoRamal.OCUPADO And Dispositivo("202").estado = EstadoRamal.OCUPADO))
+
+        Assert.Equal("ok", Central("desliga 202"))
+        Assert.True(Aguarda(Function() Dispositivo("202").estado = EstadoRamal.CONNECTION_CLEARED))
+    End Sub
+End Class
