@@ -27,7 +27,7 @@ Public Class ExchangeStartTests
         Assert.Equal("ok", Central("atende 203"))
         Assert.True(Aguarda(Function() Dispositivo("203").estado = EstadoRamal.OCUPADO And Dispositivo("202").estado = EstadoRamal.OCUPADO))
 
-        Assert.Equal("ok", Central("desliga 202"))
-        Assert.True(Aguarda(Function() Dispositivo("202").estado = EstadoRamal.CONNECTION_CLEARED))
+        Assert.Equal("ok", Central("desliga 203"))
+        Assert.True(Aguarda(Function() Dispositivo("203").estado = EstadoRamal.CONNECTION_CLEARED And Dispositivo("203").callId = ""))
     End Sub
 End Class

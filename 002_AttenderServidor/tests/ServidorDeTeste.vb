@@ -8,7 +8,7 @@ Imports System.Net.Sockets
 ''' </summary>
 Friend Module ServidorDeTeste
     Private pabx As Process
-    Private servidor As clsServidor
+    Public servidor As clsServidor
     Private ReadOnly trava As New Object
     Private parar As Boolean
 
@@ -60,6 +60,17 @@ Friend Module ServidorDeTeste
         End SyncLock
     End Function
 
+    ''' <summary>Ends every call the exchange stand-in still carries, so a test starts with none.</summary>
+    Public Sub EncerraChamadas()
+        Do
+            Dim lista As String = Central("chamadas")
+            If lista = "" Then Exit Do
+            ' "id: parte=estado,parte=estado | ..." : the first party of the first call hangs up
+            Central("desliga " & lista.Split(":"c)(1).Split("="c)(0).Trim())
+        Loop
+        Threading.Thread.Sleep(200)
+    End Sub
+
     Public Function Dispositivo(ByVal ramal As String) As clsDispositivo
         SyncLock colDispositivo
             Return colDispositivo.FirstOrDefault(Function(d) d.ramal = ramal)
@@ -97,6 +108,11 @@ Friend Class Agente
     End Sub
 
     ''' <summary>Sends code;NSU;fields and waits for the reply that starts with code;NSU.</summary>
+    ''' <summary>Waits for the extension-state event 0;2 with this state code.</summary>
+    Public Function Estado(ByVal codigo As Integer, Optional ByVal segundos As Double = 5) As String
+        Return Espera("0;2;" & codigo & ";", segundos)
+    End Function
+
     Public Function Pede(ByVal codigo As Integer, ByVal ParamArray campos() As String) As String
         nsu += 1
         Envia(codigo & ";" & nsu & ";" & String.Join(";", campos))

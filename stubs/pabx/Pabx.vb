@@ -243,8 +243,15 @@ Module Central
                 End If
             Case 7 ' ConsultationCall
                 If conexoes.Count = 0 OrElse PorId(conexoes(0).Key) Is Nothing Then Erro(id, &H82, 4) Else Resultado(id, operacao) : Consulta(conexoes(0).Value, PorId(conexoes(0).Key), chamado)
-            Case 8 ' DivertCall
-                If conexoes.Count = 0 OrElse PorId(conexoes(0).Key) Is Nothing Then Erro(id, &H82, 4) Else Resultado(id, operacao) : Desvia(conexoes(0).Value, PorId(conexoes(0).Key), chamado)
+            Case 8 ' DivertCall (an extension already on a call can't take it)
+                If conexoes.Count = 0 OrElse PorId(conexoes(0).Key) Is Nothing Then
+                    Erro(id, &H82, 4)
+                ElseIf Chamadas.Any(Function(x) x.Parte(chamado) IsNot Nothing AndAlso Achar(chamado) IsNot Nothing) Then
+                    Erro(id, &H81, 5)
+                Else
+                    Resultado(id, operacao)
+                    Desvia(conexoes(0).Value, PorId(conexoes(0).Key), chamado)
+                End If
             Case 18 ' ParkCall
                 If conexoes.Count = 0 OrElse PorId(conexoes(0).Key) Is Nothing Then Erro(id, &H82, 4) Else Resultado(id, operacao) : Estaciona(conexoes(0).Value, PorId(conexoes(0).Key))
             Case 19 ' SendDTMFTones
@@ -391,7 +398,9 @@ Module Central
     Private Sub Estaciona(ByVal quem As String, ByVal c As Chamada)
         If c.Parte(quem) IsNot Nothing Then c.Parte(quem).Estado = 4
         c.Estacionador = quem
-        Evento(quem, &HA7, Con(c.Id, quem), Disp(&H63, quem), Estado(4), Causa(25))           ' held (park)
+        For Each p As Parte In c.Partes
+            Evento(p.Nome, &HA7, Con(c.Id, quem), Disp(&H63, quem), Estado(If(p.Nome = quem, 4, 3)), Causa(25)) ' held (park)
+        Next
     End Sub
 
     Private Sub Tons(ByVal quem As String, ByVal id As Integer, ByVal digitos As String)
@@ -401,7 +410,9 @@ Module Central
             Chamadas.RemoveAll(Function(x) x.Partes.Count = 1 AndAlso x.Chamador = quem AndAlso x.Partes(0).Estado = 1)
             estacionada.Estacionador = ""
             estacionada.Parte(quem).Estado = 3
-            Evento(quem, &HAB, Con(estacionada.Id, quem), Disp(&H63, quem), Estado(3), Causa(22)) ' retrieved
+            For Each p As Parte In estacionada.Partes
+                Evento(p.Nome, &HAB, Con(estacionada.Id, quem), Disp(&H63, quem), Estado(3), Causa(22)) ' retrieved
+            Next
             Exit Sub
         End If
         Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) (id < 0 OrElse x.Id = id) AndAlso x.Parte(quem) IsNot Nothing)
@@ -415,7 +426,9 @@ Module Central
 
     Private Sub Consulta(ByVal quem As String, ByVal c As Chamada, ByVal consultado As String)
         If c.Parte(quem) IsNot Nothing Then c.Parte(quem).Estado = 4
-        Evento(quem, &HA7, Con(c.Id, quem), Disp(&H63, quem), Estado(4), Causa(37))            ' held (consultation)
+        For Each p As Parte In c.Partes
+            Evento(p.Nome, &HA7, Con(c.Id, quem), Disp(&H63, quem), Estado(If(p.Nome = quem, 4, 3)), Causa(37)) ' held (consultation)
+        Next
         Dim segunda As Chamada = Nova(quem, consultado)
         segunda.Partes.Add(New Parte With {.Nome = quem, .Estado = 3})
         Evento(quem, &HA9, Con(segunda.Id, quem), Disp(&H61, quem), Disp(&H62, consultado), Disp(&H63, quem), Estado(3), Causa(37)) ' originated
