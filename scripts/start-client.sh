@@ -11,4 +11,5 @@ if [ ! -f "$bin/DalbeLio.ini" ]; then
 fi
 cd "$bin"
 export MONO_IOMAP=all
+export LANG=pt_BR.UTF-8 LC_ALL=pt_BR.UTF-8
 if [ -n "$DISPLAY" ]; then exec mono DalbeLio.exe "$@"; else exec xvfb-run -a mono DalbeLio.exe "$@"; fi

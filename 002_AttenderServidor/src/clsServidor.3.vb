@@ -273,27 +273,27 @@ Partial Public Class clsServidor
                                 ' False.
                                 Select Case rsRotina("SinalDataFimPeriodo")
                                     Case "="
-                                        If CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case ">"
-                                        If CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<"
-                                        If CDate(Now.ToString("HH:mm")) < CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) < CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case ">="
-                                        If CDate(Now.ToString("HH:mm")) >= CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) >= CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<="
-                                        If CDate(Now.ToString("HH:mm")) <= CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) <= CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<>"
-                                        If CDate(Now.ToString("HH:mm")) <> CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) <> CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                 End Select
@@ -337,27 +337,27 @@ Partial Public Class clsServidor
                             If CDate(Now.ToString("dd/MM/yyyy")) = CDate(CDate(rsRotina("DataIniPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
                                 Select Case rsRotina("SinalDataFimPeriodo")
                                     Case "="
-                                        If CDate(Now.ToString("dd/MM/yyyy")) = CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("dd/MM/yyyy")) = CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case ">"
-                                        If CDate(Now.ToString("dd/MM/yyyy")) > CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("dd/MM/yyyy")) > CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<"
-                                        If CDate(Now.ToString("dd/MM/yyyy")) < CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) < CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("dd/MM/yyyy")) < CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) < CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case ">="
-                                        If CDate(Now.ToString("dd/MM/yyyy")) >= CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) >= CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("dd/MM/yyyy")) >= CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) >= CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<="
-                                        If CDate(Now.ToString("dd/MM/yyyy")) <= CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) <= CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("dd/MM/yyyy")) <= CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) <= CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<>"
-                                        If CDate(Now.ToString("dd/MM/yyyy")) <> CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) <> CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("dd/MM/yyyy")) <> CDate(CDate(rsRotina("DataFimPeriodo")).ToString("dd/MM/yyyy")) And CDate(Now.ToString("HH:mm")) <> CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                 End Select
@@ -381,27 +381,27 @@ Partial Public Class clsServidor
                             If CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
                                 Select Case rsRotina("SinalDataFimPeriodo")
                                     Case "="
-                                        If CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) = CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case ">"
-                                        If CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) > CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<"
-                                        If CDate(Now.ToString("HH:mm")) < CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) < CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case ">="
-                                        If CDate(Now.ToString("HH:mm")) >= CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) >= CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<="
-                                        If CDate(Now.ToString("HH:mm")) <= CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) <= CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                     Case "<>"
-                                        If CDate(Now.ToString("HH:mm")) <> CDate(CDate(rsRotina("HoraIniPeriodo")).ToString("HH:mm")) Then
+                                        If CDate(Now.ToString("HH:mm")) <> CDate(CDate(rsRotina("HoraFimPeriodo")).ToString("HH:mm")) Then
                                             bytResult = True
                                         End If
                                 End Select
