@@ -22,7 +22,8 @@ Public Class ExchangeStartTests
     Public Sub InternalCallRingsAnswersAndClears()
         Dim cti As clsDraravo = Dispositivo("202").CTI
         cti.EnviaDadosCentral(cti.MakeCall("202", "203"))
-        Assert.True(Aguarda(Function() Dispositivo("203").estado = EstadoRamal.RING And Dispositivo("202").estado = EstadoRamal.CHAMANDO))
+        ' a ringing extension last reached from outside still shows it (RING_EXTERNO)
+        Assert.True(Aguarda(Function() (Dispositivo("203").estado = EstadoRamal.RING Or Dispositivo("203").estado = EstadoRamal.RING_EXTERNO) And Dispositivo("202").estado = EstadoRamal.CHAMANDO))
 
         Assert.Equal("ok", Central("atende 203"))
         Assert.True(Aguarda(Function() Dispositivo("203").estado = EstadoRamal.OCUPADO And Dispositivo("202").estado = EstadoRamal.OCUPADO))

@@ -120,10 +120,10 @@ Friend Class Agente
     End Function
 
     ''' <summary>The first frame (not yet taken) that starts with the prefix, or Nothing.</summary>
-    Public Function Espera(ByVal prefixo As String, Optional ByVal segundos As Double = 5) As String
+    Public Function Espera(ByVal prefixo As String, Optional ByVal segundos As Double = 5, Optional ByVal emQualquerPonto As Boolean = False) As String
         Dim limite As Date = Now.AddSeconds(segundos)
         Do
-            Dim achado As String = quadros.FirstOrDefault(Function(q) q.StartsWith(prefixo))
+            Dim achado As String = quadros.FirstOrDefault(Function(q) If(emQualquerPonto, q.Contains(prefixo), q.StartsWith(prefixo)))
             If achado IsNot Nothing Then
                 quadros.Remove(achado)
                 Return achado

@@ -112,7 +112,7 @@ Public Class TelephonyTests
             Assert.NotNull(maria.Estado(129))
             Assert.Equal("0;", SemNsu(maria.Pede(20, "203")))
             Assert.Equal("1;", SemNsu(maria.Pede(20, "202")))
-            Assert.True(Aguarda(Function() Dispositivo("202").estado = EstadoRamal.RING))
+            Assert.True(Aguarda(Function() Dispositivo("202").estado = EstadoRamal.RING Or Dispositivo("202").estado = EstadoRamal.RING_EXTERNO))
             Assert.Equal("ok", Central("atende 202"))
             Assert.True(Aguarda(Function() Dispositivo("201").estado = EstadoRamal.OCUPADO_CONSULTA))
             Assert.Equal("1;", SemNsu(maria.Pede(9, "0", Conferencia, "0", "")))

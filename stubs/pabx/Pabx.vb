@@ -13,6 +13,8 @@
 '     fila <number> <device>        an outside call on the trunk is queued to a routing device
 '     atende <extension|number>     the party answers its ringing call
 '     desliga <extension|number>    the party hangs up (the call ends)
+'     transfere <extension> <device>  the extension hands its call over (e.g. an IVR port to a
+'                                   routing device)
 '     chamadas                      lists the calls
 ' Usage: mono Pabx.exe <port> [<control port>]
 Module Central
@@ -111,6 +113,8 @@ Module Central
                         If p.Length < 2 OrElse Not Atende(p(1), -1) Then resposta = "erro"
                     Case "desliga"
                         If p.Length < 2 OrElse Not Desliga(p(1), -1) Then resposta = "erro"
+                    Case "transfere"
+                        If p.Length < 3 OrElse Achar(p(2)) Is Nothing OrElse Not Transfere(p(1), p(2)) Then resposta = "erro"
                     Case "chamadas"
                         resposta = String.Join(" | ", Chamadas.Select(Function(c) c.Id & ": " & String.Join(",", c.Partes.Select(Function(x) x.Nome & "=" & x.Estado))))
                     Case Else
@@ -370,17 +374,39 @@ Module Central
     Private Function Desliga(ByVal quem As String, ByVal id As Integer, Optional ByVal soConfere As Boolean = False) As Boolean
         Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) (id < 0 OrElse x.Id = id) AndAlso x.Parte(quem) IsNot Nothing AndAlso x.Parte(quem).Estado <> 4 AndAlso x.Estacionador <> quem)
         If c Is Nothing Or soConfere Then Return c IsNot Nothing
-        ' connectionCleared: the party that hangs up, and trunks and routing devices, are cleared
-        ' (null); an extension left on the line hears the tone of a failed connection (fail).
+        ' connectionCleared: the party that hangs up, trunks, routing devices and parties not yet
+        ' talking are cleared (null); an extension left talking on the line hears the tone of a
+        ' failed connection (fail).
         For Each p As Parte In c.Partes
             Dim d As Dispositivo = Achar(p.Nome)
-            If p.Nome = quem OrElse d Is Nothing OrElse Not (d.Tipo = 0 Or d.Tipo = 7 Or d.Tipo = 11) Then
+            If p.Nome = quem OrElse p.Estado <> 3 OrElse d Is Nothing OrElse Not (d.Tipo = 0 Or d.Tipo = 7 Or d.Tipo = 11) Then
                 Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(0), Causa(48))
             Else
                 Evento(p.Nome, &HA2, Con(c.Id, quem), Disp(&H63, quem), Estado(6), Causa(48))
             End If
         Next
         Chamadas.Remove(c)
+        Return True
+    End Function
+
+    ''' <summary>The extension leaves its call, which goes on to the device: queued at a routing
+    ''' device, ringing at an extension.</summary>
+    Private Function Transfere(ByVal quem As String, ByVal destino As String) As Boolean
+        Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) x.Parte(quem) IsNot Nothing AndAlso x.Parte(quem).Estado = 3)
+        If c Is Nothing Then Return False
+        c.Partes.Remove(c.Parte(quem))
+        Dim fila As Boolean = Achar(destino).Tipo = 8
+        c.Partes.Add(New Parte With {.Nome = destino, .Estado = If(fila, 5, 2)})
+        c.Chamado = destino
+        Dim lista As New List(Of Byte)
+        For Each p As Parte In c.Partes
+            If Achar(p.Nome) IsNot Nothing Then lista.AddRange(Ber(&H30, Con(c.Id, p.Nome)))
+        Next
+        Dim conexoes() As Byte = Ber(&H30, Ber(&H30, lista.ToArray()))
+        Evento(quem, &HAD, Con(c.Id, quem), Disp(&H63, quem), Disp(&H63, destino), conexoes, Estado(0), Causa(52)) ' transferred
+        For Each p As Parte In c.Partes
+            Evento(p.Nome, &HAD, Con(c.Id, quem), Disp(&H63, quem), Disp(&H63, destino), conexoes, Estado(p.Estado), Causa(52))
+        Next
         Return True
     End Function
 
