@@ -6,7 +6,7 @@ root=$(cd "$(dirname "$0")/.." && pwd)
 bash "$root/scripts/build.sh"
 bash "$root/scripts/db.sh" reset
 export MONO_IOMAP=all
-export LANG=pt_BR.UTF-8 LC_ALL=pt_BR.UTF-8
+export LANG=pt_BR.UTF-8 LC_NUMERIC=C  # C numbers for the native font code (libgdiplus)
 # Mono's moving collector reuses an object's hash code for a new object once the first has moved;
 # the server keys its agent sockets by hash code, so it runs on the non-moving collector.
 export MONO_ENV_OPTIONS=--gc=boehm
