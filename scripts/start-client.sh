@@ -13,5 +13,4 @@ cd "$bin"
 export MONO_IOMAP=all
 # Mono's moving collector repeats hash codes (see README); its WinForms text cache keys on them too
 export MONO_ENV_OPTIONS=--gc=boehm
-export LANG=pt_BR.UTF-8 LC_NUMERIC=C  # C numbers for the native font code (libgdiplus)
-if [ -n "$DISPLAY" ]; then exec mono DalbeLio.exe "$@"; else exec xvfb-run -a mono DalbeLio.exe "$@"; fi
+if [ -n "$DISPLAY" ]; then exec mono DalbeLio.exe "$@"; else exec xvfb-run -a -s "-screen 0 1024x768x24" mono DalbeLio.exe "$@"; fi

@@ -40,7 +40,7 @@ INI
 fi
 cd "$bin"
 export MONO_IOMAP=all
-export LANG=pt_BR.UTF-8 LC_NUMERIC=C  # C numbers for the native font code (libgdiplus)
+export LANG=pt_BR.UTF-8
 # the server keys its agent sockets by hash code: the non-moving collector keeps those unique
 export MONO_ENV_OPTIONS=--gc=boehm
 mono-service -l:"$run/server.lock" -d:"$bin" AttenderServidor.exe

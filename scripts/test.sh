@@ -6,7 +6,6 @@ root=$(cd "$(dirname "$0")/.." && pwd)
 bash "$root/scripts/build.sh"
 bash "$root/scripts/db.sh" reset
 export MONO_IOMAP=all
-export LANG=pt_BR.UTF-8 LC_NUMERIC=C  # C numbers for the native font code (libgdiplus)
 # Mono's moving collector reuses an object's hash code for a new object once the first has moved;
 # the server keys its agent sockets by hash code, so it runs on the non-moving collector.
 export MONO_ENV_OPTIONS=--gc=boehm
@@ -15,7 +14,10 @@ for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
     bin="$root/$dir/bin/Debug/net48"
     [ -d "$bin" ] || continue
     dll=$(ls "$bin"/*.Tests.dll | head -1)
-    out=$(cd "$bin" && xvfb-run -a mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow -parallel none 2>&1) || status=1
+    # the server reads and writes dates day first (pt_BR); the desktop keeps the machine's locale,
+    # since libgdiplus' text drawing breaks under pt_BR
+    case $dir in 002_*) locale="LANG=pt_BR.UTF-8" ;; *) locale="LANG=C.UTF-8" ;; esac
+    out=$(cd "$bin" && env $locale xvfb-run -a -s "-screen 0 1024x768x24" mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow -parallel none 2>&1) || status=1
     echo "$out" | grep -vE "^\s*$" | grep -E "\[FAIL\]|Total:|Assert|Expected|Actual|Exception|   at " | head -200 || true
     line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -1)
     total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')

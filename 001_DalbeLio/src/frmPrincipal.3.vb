@@ -175,6 +175,10 @@ ErroSocket:
                         ' The packet has to reach frmSplash before ShowDialog, so the password
                         ' change screen has it when it opens.
                         frmSplash.SetPacote(colPacote)
+                        ' Before the first login (the packet comes at the connection) the start
+                        ' opens the login window itself: a second ShowDialog of it is refused on
+                        ' .NET and re-entered, while the first is being built, on Mono.
+                        If Not varCliente.Autenticado Then Exit Select
                         frmLogin.ShowDialog()
                         ' An agent who does not authenticate after the forced change loses the
                         ' main form.

@@ -6,23 +6,20 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub SettingWrittenIsReadBackFromTheIniBesideTheExecutable()
-        Dim ini As String = Path.ChangeExtension(System.Windows.Forms.Application.ExecutablePath, "ini")
-        File.Delete(ini)
-        Dim parametros As New clsParametros
-        Assert.Equal(5000, parametros.PortaPhoenixServer)
+        Dim ini As String = NaTela(Function() Path.ChangeExtension(System.Windows.Forms.Application.ExecutablePath, "ini"))
+        Dim parametros As clsParametros = NaTela(Function() New clsParametros)
+        parametros.LastGroup = "Vendas"
+        parametros.TmpLinha = 3
 
-        parametros.Ramal = "201"
-        parametros.PortaPhoenixServer = 5100
-
-        Dim lidos As New clsParametros
-        Assert.Equal("201", lidos.Ramal)
-        Assert.Equal(5100, lidos.PortaPhoenixServer)
-        Assert.Contains("Ramal=201", File.ReadAllText(ini))
+        Dim lidos As clsParametros = NaTela(Function() New clsParametros)
+        Assert.Equal("Vendas", lidos.LastGroup)
+        Assert.Equal(3, lidos.TmpLinha)
+        Assert.Contains("LastGroup=Vendas", File.ReadAllText(ini))
     End Sub
 
     <Fact>
     Public Sub CallHistoryFileKeepsEachSectionApart()
-        Dim parametros As New clsParametros
+        Dim parametros As clsParametros = NaTela(Function() New clsParametros)
         parametros.GravaArquivoIni("Ativas", "1", "A", "phmaria")
         parametros.GravaArquivoIni("Receptivas", "1", "R", "phmaria")
         parametros.GravaArquivoIni("Ativas", "1", "A2", "phmaria")

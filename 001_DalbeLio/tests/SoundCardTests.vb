@@ -6,13 +6,13 @@ Public Class SoundCardTests
 
     <Fact>
     Public Sub MciRecordingIsSavedAsWaveOfTheFormatSetAndTheTimeRecorded()
-        Dim wav As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "teste_mci.wav")
+        Dim wav As String = NaTela(Function() Path.Combine(System.Windows.Forms.Application.StartupPath, "teste_mci.wav"))
         File.Delete(wav)
-        Dim mixer As New clsMixer
-        mixer.RecordWave(0)
+        Dim mixer As clsMixer = NaTela(Function() New clsMixer)
+        NaTela(Sub() mixer.RecordWave(0))
         Threading.Thread.Sleep(1000)
-        mixer.SaveWave("teste_mci.wav", 0)
-        mixer.CloseWave(0)
+        NaTela(Sub() mixer.SaveWave("teste_mci.wav", 0))
+        NaTela(Sub() mixer.CloseWave(0))
 
         Dim dados As Byte() = File.ReadAllBytes(wav)
         Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(dados, 0, 4))
@@ -25,10 +25,12 @@ Public Class SoundCardTests
 
     <Fact>
     Public Sub DeviceListOffersTheInputDevice()
-        Dim combo As New System.Windows.Forms.ComboBox
-        Dim parametros As New clsParametros
-        parametros.ListDevice(combo)
-        Assert.Equal(1, combo.Items.Count)
+        Assert.Equal(1, NaTela(Function()
+                                   Dim combo As New System.Windows.Forms.ComboBox
+                                   Dim parametros As New clsParametros
+                                   parametros.ListDevice(combo)
+                                   Return combo.Items.Count
+                               End Function))
     End Sub
 
 End Class
