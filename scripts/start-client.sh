@@ -11,6 +11,7 @@ if [ ! -f "$bin/DalbeLio.ini" ]; then
 fi
 cd "$bin"
 export MONO_IOMAP=all
+export LANG=pt_BR.UTF-8
 # Mono's moving collector repeats hash codes (see README); its WinForms text cache keys on them too
 export MONO_ENV_OPTIONS=--gc=boehm
 if [ -n "$DISPLAY" ]; then exec mono DalbeLio.exe "$@"; else exec xvfb-run -a -s "-screen 0 1024x768x24" mono DalbeLio.exe "$@"; fi

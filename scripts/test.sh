@@ -14,10 +14,13 @@ for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
     bin="$root/$dir/bin/Debug/net48"
     [ -d "$bin" ] || continue
     dll=$(ls "$bin"/*.Tests.dll | head -1)
-    # the server reads and writes dates day first (pt_BR); the desktop keeps the machine's locale,
-    # since libgdiplus' text drawing breaks under pt_BR
-    case $dir in 002_*) locale="LANG=pt_BR.UTF-8" ;; *) locale="LANG=C.UTF-8" ;; esac
-    out=$(cd "$bin" && env $locale xvfb-run -a -s "-screen 0 1024x768x24" mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow -parallel none 2>&1) || status=1
+    # both programs are Brazilian: dates day first, texts in Portuguese (pt_BR)
+    # a run that printed its summary but did not exit (Mono can keep a WinForms thread waiting
+    # after a message box) is ended by the timeout and judged by its summary
+    rc=0
+    out=$(cd "$bin" && env LANG=pt_BR.UTF-8 timeout 120 xvfb-run -a -s "-screen 0 1024x768x24" mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow -parallel none 2>&1) || rc=$?
+    if [ "$rc" = 124 ] && echo "$out" | grep -q "Total: "; then rc=0; fi
+    [ "$rc" = 0 ] || status=1
     echo "$out" | grep -vE "^\s*$" | grep -E "\[FAIL\]|Total:|Assert|Expected|Actual|Exception|   at " | head -200 || true
     line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -1)
     total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')

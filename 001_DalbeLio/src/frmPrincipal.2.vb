@@ -235,7 +235,7 @@ Partial Class frmPrincipal
 
         If Not varCliente.KitIntegracao And colPacote(colPacote.Count) <> -1 Then Exit Sub
 
-        If Me.InvokeRequired Then
+        If Me.InvokeRequired Or Threading.Thread.CurrentThread.IsThreadPoolThread Then
             Dim reg() As Object = {colPacote}
             BeginInvoke(New delegateIntegracao(AddressOf AnalisaPacoteIntegracao), reg)
         Else

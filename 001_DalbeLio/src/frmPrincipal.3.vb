@@ -79,7 +79,7 @@ ErroSocket:
 
     Private Sub SetTransfere(ByVal Texto As String, ByVal Externo As Integer)
 
-        If Me.InvokeRequired = True Then
+        If Me.InvokeRequired = True Or Threading.Thread.CurrentThread.IsThreadPoolThread Then
             Dim d As New SetText(AddressOf SetTransfere)
             Dim args() As Object = {Texto, Externo}
             Me.BeginInvoke(d, args)
@@ -101,7 +101,7 @@ ErroSocket:
     Private Sub SetAssinante(ByVal Texto As String, ByVal Externo As Integer)
 
 
-        If Me.InvokeRequired = True Then
+        If Me.InvokeRequired = True Or Threading.Thread.CurrentThread.IsThreadPoolThread Then
             Dim d As New SetText(AddressOf SetAssinante)
             Dim args() As Object = {Texto, Externo}
             Me.BeginInvoke(d, args)
@@ -127,7 +127,7 @@ ErroSocket:
 
     Private Sub SetEstadoAgente(ByVal Texto As String, ByVal Externo As Integer)
         Try
-            If Me.InvokeRequired = True Then
+            If Me.InvokeRequired = True Or Threading.Thread.CurrentThread.IsThreadPoolThread Then
                 Dim d As New SetText(AddressOf SetEstadoAgente)
                 Dim args() As Object = {Texto, Externo}
                 Me.BeginInvoke(d, args)
@@ -148,7 +148,7 @@ ErroSocket:
     Private Sub TrataEvento(ByVal colPacote As Collection)
         If varCliente.Apelido = "FIM" Then Exit Sub
         Try
-            If Me.InvokeRequired = True Then
+            If Me.InvokeRequired = True Or Threading.Thread.CurrentThread.IsThreadPoolThread Then
                 Dim d As New delegateTrata(AddressOf TrataEvento)
                 Dim args() As Object = {colPacote}
                 Me.BeginInvoke(d, args)
@@ -199,7 +199,7 @@ ErroSocket:
     ''' </summary>
     Private Sub TrataResposta(ByVal colPacote As Collection)
 
-        If Me.InvokeRequired = True Then
+        If Me.InvokeRequired = True Or Threading.Thread.CurrentThread.IsThreadPoolThread Then
             Dim d As New delegateTrata(AddressOf TrataResposta)
             Dim args() As Object = {colPacote}
             Me.BeginInvoke(d, args)

@@ -35,6 +35,11 @@ Friend Module ClienteDeTeste
         t.IsBackground = True
         t.Start()
         pronto.WaitOne()
+        ' at the end of the run the desktop's loop is ended, as closing it would
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
+                                                            ui.BeginInvoke(Sub() Application.ExitThread())
+                                                            t.Join(3000)
+                                                        End Sub
         ' message boxes are answered (and their text kept) as a user would close them
         Dim fechador As New Threading.Thread(Sub()
                                                  Do

@@ -13,3 +13,94 @@ Public Class SessionTests
         Assert.Equal("Draravo", NaTela(Function() varCliente.Modelo))
     End Sub
 End Class
+
+''' <summary>The desktop's jobs once logged in (C5, C8, C11, C12, C14, C15, C16, C17, C6).</summary>
+Public Class DesktopJobTests
+    Public Sub New()
+        ClienteDeTeste.Entra()
+    End Sub
+
+    Private Shared Function Principal() As Global.DalbeLio.frmPrincipal
+        Return Formularios.frmPrincipal
+    End Function
+
+    <Fact>
+    Public Sub LoginPauseIsLeftFromTheToolbar()
+        Servidor.Envia("4;1;2;1;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblEstadoAgente.Text) = "PAUSA LOGIN"))
+        Servidor.Esquece()
+        NaTela(Sub() Principal().toolPausaProdutiva.PerformClick())
+        Dim pedido As String = Servidor.Espera("4;")
+        Assert.EndsWith(";0", pedido)
+        Servidor.Responde(pedido, "0;1;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblEstadoAgente.Text) = "PAUSA DESATIVADA"))
+    End Sub
+
+    <Fact>
+    Public Sub SupervisorHelpIsAskedFor()
+        NaTela(Sub() Principal().Toolapoiosupervisor.PerformClick())
+        Assert.NotNull(Servidor.Espera("13;", 5))
+    End Sub
+
+    <Fact>
+    Public Sub RingingCallIsShownAnsweredAndKeptInTheHistory()
+        Servidor.Envia("0;2;66;1133334444;201;;1133334444;Atendimento;0;55;")
+        Assert.True(Aguarda(Function() NaTela(Function() varCliente.EstadoRamal) = "66"))
+        Assert.Equal("1133334444", NaTela(Function() Principal().txtAssinante.Text))
+        Assert.Equal("55", NaTela(Function() Principal().lblCodAtendimento.Text))
+        NaTela(Sub() Principal().toolGancho.PerformClick())
+        Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
+        Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;55;")
+        Assert.True(Aguarda(Function() NaTela(Function() varCliente.EstadoRamal) = "129"))
+        NaTela(Sub() Principal().Tooldesligar.PerformClick())
+        Assert.Equal(Chr(253), Servidor.Espera("9;").Split(";"c)(3))
+        Servidor.Envia("0;2;0;;;;;;0;0;")
+        Dim historico As String = NaTela(Function() IO.File.ReadAllText(IO.Path.Combine(Application.StartupPath, "phmaria.ini")))
+        Assert.Contains("[Receptivas]", historico)
+    End Sub
+
+    <Fact>
+    Public Sub WaitingQueueIsShown()
+        Servidor.Envia("0;6;3;45;1;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblLigEspera.Text) = "Espera 03"))
+    End Sub
+
+    <Fact>
+    Public Sub SoundSignallingIsToggled()
+        Dim antes As String = NaTela(Function() CStr(Principal().btnsinalizacao.Tag))
+        NaTela(Sub() Principal().btnsinalizacao.PerformClick())
+        Assert.NotEqual(antes, NaTela(Function() CStr(Principal().btnsinalizacao.Tag)))
+        NaTela(Sub() Principal().btnsinalizacao.PerformClick())
+        Assert.Equal(antes, NaTela(Function() CStr(Principal().btnsinalizacao.Tag)))
+    End Sub
+
+    <Fact>
+    Public Sub LicenceSplashShowsTheDataTheServerSent()
+        NaTela(Sub() Formularios.frmSplash.Show())
+        Dim empresa As String = NaTela(Function() Formularios.frmSplash.lblEmpresa.Text)
+        Dim modulos As Integer = NaTela(Function() Formularios.frmSplash.lsvModulos.Items.Count)
+        NaTela(Sub() Formularios.frmSplash.Close())
+        Assert.Contains("Empresa Exemplo", empresa)
+        Assert.Equal(2, modulos)
+    End Sub
+
+    <Fact>
+    Public Sub KanbanOpensTheAddressBuiltFromTheSettings()
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.ModuloWEB = "http://127.0.0.1/cti"
+               End Sub)
+        NaTela(Sub() Principal().btnkanban.PerformClick())
+        Assert.StartsWith("http://127.0.0.1/cti/kanban/index.php?", SHDocVw.InternetExplorer.LastNavigated)
+        Assert.Contains("&AP=maria", SHDocVw.InternetExplorer.LastNavigated)
+    End Sub
+
+    <Fact>
+    Public Sub IntegrationPortAnswersTheCall()
+        Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
+            Dim comando() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & "1;-1" & Chr(3))
+            integracao.GetStream().Write(comando, 0, comando.Length)
+            Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
+        End Using
+    End Sub
+End Class

@@ -32,9 +32,18 @@ static void copy_out(char *out, int size, const char *value) {
     out[size - 1] = 0;
 }
 
+/* a Windows path (C:\\dir\\file.ini) names the same file with slashes here */
+static const char *unix_path(const char *file, char *buf, size_t size) {
+    size_t i;
+    snprintf(buf, size, "%s", file ? file : "");
+    for (i = 0; buf[i]; i++) if (buf[i] == '\\') buf[i] = '/';
+    return buf;
+}
+
 int GetPrivateProfileString(const char *section, const char *key, const char *def,
-                            char *out, int size, const char *file) {
-    char line[4096], current[1024] = "";
+                            char *out, int size, const char *file_name) {
+    char line[4096], current[1024] = "", path[4096];
+    const char *file = unix_path(file_name, path, sizeof path);
     FILE *f = fopen(file, "r");
     if (f) {
         while (fgets(line, sizeof line, f)) {
@@ -50,20 +59,21 @@ int GetPrivateProfileString(const char *section, const char *key, const char *de
             if (key && strcasecmp(trim(l), key) == 0) {
                 fclose(f);
                 copy_out(out, size, trim(eq + 1));
-                copied_back(section); copied_back(key); copied_back(def); copied_back(file);
+                copied_back(section); copied_back(key); copied_back(def); copied_back(file_name);
                 return (int)strlen(out);
             }
         }
         fclose(f);
     }
     copy_out(out, size, def);
-    copied_back(section); copied_back(key); copied_back(def); copied_back(file);
+    copied_back(section); copied_back(key); copied_back(def); copied_back(file_name);
     return (int)strlen(out);
 }
 
 int WritePrivateProfileString(const char *section, const char *key, const char *value,
-                              const char *file) {
-    char line[4096], current[1024] = "", copy[4096];
+                              const char *file_name) {
+    char line[4096], current[1024] = "", copy[4096], path[4096];
+    const char *file = unix_path(file_name, path, sizeof path);
     char *text = NULL;
     size_t len = 0, cap = 0;
     int in_section = 0, section_seen = 0, done = 0;
@@ -129,7 +139,7 @@ write:
         if (f) { fclose(f); if (rename(temp, file) != 0) { remove(temp); f = NULL; } }
     }
     free(text);
-    copied_back(section); copied_back(key); copied_back(value); copied_back(file);
+    copied_back(section); copied_back(key); copied_back(value); copied_back(file_name);
     return f != NULL;
 }
 
