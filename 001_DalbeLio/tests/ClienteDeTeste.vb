@@ -99,6 +99,12 @@ Friend Module ClienteDeTeste
         Aguarda(Function() NaTela(Function() Formularios.frmPrincipal.Visible And varCliente.Autenticado))
     End Sub
 
+    ''' <summary>Runs on the UI thread without waiting (for what opens a modal window).</summary>
+    Public Sub SemEsperar(ByVal a As Action)
+        Tela()
+        ui.BeginInvoke(a)
+    End Sub
+
     Public Function NaTela(Of T)(ByVal f As Func(Of T)) As T
         Tela()
         Return CType(ui.Invoke(f), T)

@@ -103,4 +103,47 @@ Public Class DesktopJobTests
             Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PasswordIsChangedThroughItsWindow()
+        SemEsperar(Sub() Principal().btnsenha.PerformClick())
+        Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmAlteraSenha.Visible)))
+        NaTela(Sub()
+                   Formularios.frmAlteraSenha.txtSenhaAtual.Text = "segredo"
+                   Formularios.frmAlteraSenha.txtNovaSenha.Text = "nova1"
+                   Formularios.frmAlteraSenha.txtConfirmacao.Text = "nova1"
+                   Formularios.frmAlteraSenha.btnGravar.PerformClick()
+               End Sub)
+        Dim pedido() As String = Servidor.Espera("15;").Split(";"c)
+        Assert.Equal(New String() {"maria", "nova1"}, New String() {pedido(2), pedido(3)})
+        Servidor.Responde(String.Join(";", pedido), "1;")
+        Assert.True(Aguarda(Function() NaTela(Function() varCliente.Senha) = "nova1"))
+        NaTela(Sub() varCliente.Senha = "segredo")
+    End Sub
+
+    <Fact>
+    Public Sub ChatListsTheAgentsSendsAndReceives()
+        ' the chat button's handler (btnchat.Click)
+        NaTela(Sub() Principal().GetType().GetMethod("btnagendainterna_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal().btnchat, EventArgs.Empty}))
+        Dim lista As String = Servidor.Espera("12;")
+        Servidor.Responde(lista, "1;joao;202;0;1;")
+        Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmChat.lsvAgente.Items.Count) = 1))
+        NaTela(Sub()
+                   Dim chat As Global.DalbeLio.frmChat = Formularios.frmChat
+                   chat.lsvAgente.Items(0).Checked = True
+                   chat.txtEnviar.Text = "bom dia"
+                   ' the Enter key in the text box, as typed
+                   chat.GetType().GetMethod("txtEnviar_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chat, New Object() {chat.txtEnviar, New KeyPressEventArgs(Chr(13))})
+               End Sub)
+        Assert.EndsWith(";bom dia;", Servidor.Espera("8;"))
+        Servidor.Envia("0;8;joao;oi maria;")
+        Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmChat.txtReceber.Text).Contains("oi maria")))
+    End Sub
+
+    <Fact>
+    Public Sub WebWindowsBuildTheSessionsQuery()
+        Dim consulta As String = NaTela(Function() Formularios.frmWebForm.GetParUrl(New clsParametros))
+        Assert.Contains("&CG=1&CA=1&AP=maria", consulta)
+        Assert.Contains("&RA=201", consulta)
+    End Sub
 End Class
