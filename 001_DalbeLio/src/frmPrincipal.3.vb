@@ -88,6 +88,9 @@ ErroSocket:
             ' Transferring to the agent's own extension is ignored.
             If objParametros.Ramal = Texto.Trim Then Exit Sub 'VERIFICA SE RAMAL PARA TRANSFERIR O MESMO VALOR DO RAMAL PRINCIPAL
             Dim staRAMAL_BUSY As Boolean = False
+            ' The target goes into the number box, which the transfer and the dial send (as
+            ' frmSelecionarRamal's OK does).
+            txtAssinante.Text = Texto.Trim
             If toolAgendaInterna.Enabled Then                 'SE AGENTE INTERNO OU EXTERNO
                 ' The transfer is sent only when the permission request returns 1.
                 If EnviaPacotePermissaoTransferencia(Texto.Trim) = 1 Then EnviaPacoteTransferir(False) Else MsgBox(SELECIONA_Msg_MsgBox, MsgBoxStyle.Exclamation) 'TRANSFERIR CHAMADA

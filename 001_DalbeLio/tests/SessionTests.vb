@@ -24,6 +24,11 @@ Public Class DesktopJobTests
         Return Formularios.frmPrincipal
     End Function
 
+    ''' <summary>Runs a button's Click handler of the main window, as its click does.</summary>
+    Private Shared Sub Clica(ByVal tratador As String, ByVal botao As Control)
+        Principal().GetType().GetMethod(tratador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {botao, EventArgs.Empty})
+    End Sub
+
     <Fact>
     Public Sub LoginPauseIsLeftFromTheToolbar()
         Servidor.Envia("4;1;2;1;")
@@ -123,8 +128,7 @@ Public Class DesktopJobTests
 
     <Fact>
     Public Sub ChatListsTheAgentsSendsAndReceives()
-        ' the chat button's handler (btnchat.Click)
-        NaTela(Sub() Principal().GetType().GetMethod("btnagendainterna_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal().btnchat, EventArgs.Empty}))
+        NaTela(Sub() Clica("btnagendainterna_Click", Principal().btnchat))
         Dim lista As String = Servidor.Espera("12;")
         Servidor.Responde(lista, "1;joao;202;0;1;")
         Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmChat.lsvAgente.Items.Count) = 1))
@@ -145,5 +149,32 @@ Public Class DesktopJobTests
         Dim consulta As String = NaTela(Function() Formularios.frmWebForm.GetParUrl(New clsParametros))
         Assert.Contains("&CG=1&CA=1&AP=maria", consulta)
         Assert.Contains("&RA=201", consulta)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsScreenShowsAndSavesTheIni()
+        SemEsperar(Sub() Clica("btnconfiguracao_Click", Principal().btnconfiguracao))
+        Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmParametros.Visible)))
+        Assert.Equal("15500", NaTela(Function() Formularios.frmParametros.txtPortaPhoenixServer.Text))
+        Assert.Equal(1, NaTela(Function() Formularios.frmParametros.dspaudio.Items.Count))
+        NaTela(Sub()
+                   Formularios.frmParametros.txtTmpLinha.Text = "2"
+                   Formularios.frmParametros.btngravar.PerformClick()
+               End Sub)
+        Assert.True(Aguarda(Function() NaTela(Function() New clsParametros().TmpLinha) = 2))
+        NaTela(Sub() Formularios.frmParametros.Close())
+    End Sub
+
+    <Fact>
+    Public Sub IntegrationTransferAsksPermissionThenTransfers()
+        Servidor.Esquece()
+        Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
+            Dim comando() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & "7;202;-1" & Chr(3))
+            integracao.GetStream().Write(comando, 0, comando.Length)
+            Dim pedido As String = Servidor.Espera("20;")
+            Assert.EndsWith(";202;", pedido)
+            Servidor.Responde(pedido, "1;")
+            Assert.EndsWith(";0;202;0;;", Servidor.Espera("9;", 8))
+        End Using
     End Sub
 End Class
