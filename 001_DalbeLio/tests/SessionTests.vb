@@ -177,4 +177,23 @@ Public Class DesktopJobTests
             Assert.EndsWith(";0;202;0;;", Servidor.Espera("9;", 8))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ServiceRecordedCallBecomesAnMp3AndARecord()
+        Dim pasta As String = IO.Path.Combine("/tmp/gravacoes", Now.ToString("yyyy-MM"), "Ligacoes")
+        Dim antes As Integer = If(IO.Directory.Exists(pasta), IO.Directory.GetFiles(pasta, "*.mp3").Length, 0)
+        Servidor.Esquece()
+        ' an answered call of a service that records (field 9 = 1), attendance 77
+        Servidor.Envia("0;2;66;1133334444;201;;1133334444;Atendimento;1;77;")
+        Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;1;77;")
+        Assert.True(Aguarda(Function() NaTela(Function() varCliente.GravacaoIniciada)))
+        Threading.Thread.Sleep(1500)
+        ' the line is free again; the server still names the attendance
+        Servidor.Envia("0;2;0;;;;;;0;77;")
+        Dim registro As String = Servidor.Espera("18;", 10)
+        Assert.NotNull(registro)
+        Assert.EndsWith("_00000077", registro.Split(";"c)(7))
+        Servidor.Responde(registro, "99;")
+        Assert.True(Aguarda(Function() IO.Directory.Exists(pasta) AndAlso IO.Directory.GetFiles(pasta, "*.mp3").Length > antes, 20))
+    End Sub
 End Class
