@@ -196,4 +196,36 @@ Public Class DesktopJobTests
         Servidor.Responde(registro, "99;")
         Assert.True(Aguarda(Function() IO.Directory.Exists(pasta) AndAlso IO.Directory.GetFiles(pasta, "*.mp3").Length > antes, 20))
     End Sub
+
+    <Fact>
+    Public Sub WebWindowsNavigateToTheAddressesTheyBuild()
+        Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.ModuloWEB = "http://127.0.0.1/cti/"
+                   parametros.AtivarLOG = 1
+               End Sub)
+        Try
+            Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;88;")
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().lblCodAtendimento.Text) = "88"))
+            Servidor.Envia("0;6;2;30;1;")
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().lblLigEspera.Text) = "Espera 02"))
+            NaTela(Sub()
+                       Clica("lblCodAtendimento_Click", Principal().lblCodAtendimento)
+                       Clica("lblLigEspera_Click", Principal().lblLigEspera)
+                       Clica("lblPerdas_Click", Principal().lblPerdas)
+                   End Sub)
+            Dim texto As String = IO.File.ReadAllText(log)
+            Assert.Contains("WEB_Qualificar => http://127.0.0.1/cti/att_phoenix.php?KEY=", texto)
+            Assert.Contains("&ID=88&FN=1133334444&CG=1&CA=1&AP=maria", texto)
+            Assert.Contains("lblLigEspera => http://127.0.0.1/cti/att_phoenix.php?KEY=", texto)
+            Assert.Contains("WEB_MostrarPerdas => http://127.0.0.1/cti/att_phoenix.php?KEY=", texto)
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.AtivarLOG = 0
+                   End Sub)
+            Servidor.Envia("0;2;0;;;;;;0;0;")
+        End Try
+    End Sub
 End Class
