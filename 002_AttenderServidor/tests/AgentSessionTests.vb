@@ -49,11 +49,6 @@ Public Class AgentSessionTests
         End Using
     End Sub
 
-    ''' <summary>The fields after code and NSU.</summary>
-    Private Shared Function SemNsu(ByVal quadro As String) As String
-        Return quadro.Substring(quadro.IndexOf(";"c, quadro.IndexOf(";"c) + 1) + 1)
-    End Function
-
     Private Shared Function EstadoAberto(ByVal codAgente As Integer) As String
         Return CStr(Banco.Executa("SELECT CONCAT(CodEstado, '/', CodMotivo) FROM cti_estado_agente WHERE CodAgente=" & codAgente & " AND DataFim IS NULL"))
     End Function

@@ -77,6 +77,11 @@ Friend Module ServidorDeTeste
         End SyncLock
     End Function
 
+    ''' <summary>The fields of a reply after its code and NSU.</summary>
+    Public Function SemNsu(ByVal quadro As String) As String
+        Return quadro.Substring(quadro.IndexOf(";"c, quadro.IndexOf(";"c) + 1) + 1)
+    End Function
+
     ''' <summary>Waits until the condition holds (the server works in its own passes).</summary>
     Public Function Aguarda(ByVal condicao As Func(Of Boolean), Optional ByVal segundos As Double = 5) As Boolean
         Dim limite As Date = Now.AddSeconds(segundos)

@@ -28,10 +28,6 @@ Public Class TelephonyTests
         Return a
     End Function
 
-    Private Shared Function SemNsu(ByVal quadro As String) As String
-        Return quadro.Substring(quadro.IndexOf(";"c, quadro.IndexOf(";"c) + 1) + 1)
-    End Function
-
     Private Shared Function Campo(ByVal quadro As String, ByVal n As Integer) As String
         Return quadro.Split(";"c)(n - 1)
     End Function
