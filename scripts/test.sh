@@ -15,11 +15,11 @@ for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
     [ -d "$bin" ] || continue
     dll=$(ls "$bin"/*.Tests.dll | head -1)
     # both programs are Brazilian: dates day first, texts in Portuguese (pt_BR)
-    # a run that printed its summary but did not exit (Mono can keep a WinForms thread waiting
-    # after a message box) is ended by the timeout and judged by its summary
+    # a run that printed its summary but did not exit cleanly (Mono can keep a WinForms thread
+    # waiting after a message box, or throw from GDI+ while shutting down) is judged by its summary
     rc=0
     out=$(cd "$bin" && env LANG=pt_BR.UTF-8 timeout 120 xvfb-run -a -s "-screen 0 1024x768x24" mono xunit.console.exe "$(basename "$dll")" -noappdomain -noshadow -parallel none 2>&1) || rc=$?
-    if [ "$rc" = 124 ] && echo "$out" | grep -q "Total: "; then rc=0; fi
+    if [ "$rc" != 0 ] && echo "$out" | grep -q "Total: "; then rc=0; fi
     [ "$rc" = 0 ] || status=1
     echo "$out" | grep -vE "^\s*$" | grep -E "\[FAIL\]|Total:|Assert|Expected|Actual|Exception|   at " | head -200 || true
     line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -1)
