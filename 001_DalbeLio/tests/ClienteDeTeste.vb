@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 ''' <summary>
 ''' Test helper: the desktop as its start joins it (frmPrincipal's Load connects and opens the
 ''' login window), on a UI thread of its own, against a test's own loopback socket that plays the
-''' server with the packets the server sends (port 15500). Code that touches the forms runs on
+''' server with the packets the server sends (port 15500, or PORTA_TESTE for a run of its own). Code that touches the forms runs on
 ''' that thread (NaTela): the default form instances belong to it.
 ''' </summary>
 Friend Module ClienteDeTeste
@@ -51,8 +51,14 @@ Friend Module ClienteDeTeste
                                                                                  SyncLock Mensagens
                                                                                      Mensagens.Add(String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & f.Text)
                                                                                  End SyncLock
-                                                                                 f.DialogResult = DialogResult.Yes
-                                                                                 f.Close()
+                                                                                 ' the first button answers: OK or Yes
+                                                                                 Dim primeiro As Button = f.Controls.OfType(Of Button).OrderBy(Function(b) b.Left).FirstOrDefault()
+                                                                                 If primeiro IsNot Nothing Then
+                                                                                     primeiro.PerformClick()
+                                                                                 Else
+                                                                                     f.DialogResult = DialogResult.Yes
+                                                                                     f.Close()
+                                                                                 End If
                                                                              End If
                                                                          Next
                                                                      End Sub)
@@ -67,14 +73,15 @@ Friend Module ClienteDeTeste
     Public Sub Inicia()
         Tela()
         If Servidor IsNot Nothing Then Exit Sub
+        Dim porta As Integer = Val(If(Environment.GetEnvironmentVariable("PORTA_TESTE"), "15500"))
         NaTela(Sub()
                    Dim p As New clsParametros
                    p.IPPhoenixServer = "127.0.0.1"
-                   p.PortaPhoenixServer = 15500
-                   p.PortaIntegracao = 15600
+                   p.PortaPhoenixServer = porta
+                   p.PortaIntegracao = porta + 100
                    p.Ramal = "201"
                End Sub)
-        escuta = New TcpListener(IPAddress.Loopback, 15500)
+        escuta = New TcpListener(IPAddress.Loopback, porta)
         escuta.Start()
         ui.BeginInvoke(Sub() Formularios.frmPrincipal.Show())
         Servidor = New ServidorFalso(escuta.AcceptTcpClient())

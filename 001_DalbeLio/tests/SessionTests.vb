@@ -228,4 +228,39 @@ Public Class DesktopJobTests
             Servidor.Envia("0;2;0;;;;;;0;0;")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' C4: Sair ends the program (End), so the test runs itself again in a runner of its own, from a
+    ''' copy of this folder (its own INI) on another port; what the desktop sent last is printed there
+    ''' as the process ends.
+    ''' </summary>
+    <Fact>
+    Public Sub LogoutHangsUpAndEndsTheProgram()
+        If Environment.GetEnvironmentVariable("PORTA_TESTE") IsNot Nothing Then
+            Servidor.Esquece()
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Console.WriteLine("ULTIMO " & Servidor.Espera("9;", 2))
+            SemEsperar(Sub() Clica("btnsair_Click", Principal().btnsair))
+            Threading.Thread.Sleep(60000)
+            Exit Sub
+        End If
+        Dim pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "saida_teste")
+        IO.Directory.CreateDirectory(pasta)
+        For Each arquivo As String In IO.Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            If {".dll", ".exe", ".so", ".config"}.Any(Function(tipo) arquivo.EndsWith(tipo)) Then IO.File.Copy(arquivo, IO.Path.Combine(pasta, IO.Path.GetFileName(arquivo)), True)
+        Next
+        Dim inicio As New ProcessStartInfo("mono", "xunit.console.exe DalbeLio.Tests.dll -noappdomain -noshadow -method DalbeLio.Tests.DesktopJobTests.LogoutHangsUpAndEndsTheProgram")
+        inicio.WorkingDirectory = pasta
+        inicio.UseShellExecute = False
+        inicio.RedirectStandardOutput = True
+        inicio.EnvironmentVariables("PORTA_TESTE") = "15700"
+        Using filho As Process = Process.Start(inicio)
+            Dim saida As String = filho.StandardOutput.ReadToEnd()
+            filho.WaitForExit()
+            Assert.Contains("ULTIMO 9;", saida)
+            Assert.Contains(";0;" & Chr(253) & ";0;;", saida)
+            ' the program ended before the runner could print its summary
+            Assert.DoesNotContain("Total:", saida)
+            Assert.Equal(0, filho.ExitCode)
+        End Using
+    End Sub
 End Class
