@@ -110,6 +110,19 @@ Public Class DesktopJobTests
     End Sub
 
     <Fact>
+    Public Sub IntegrationPortAsksTheServersTime()
+        Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
+            Dim comando() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & "9999;-1" & Chr(3))
+            integracao.GetStream().Write(comando, 0, comando.Length)
+            Servidor.Responde(Servidor.Espera("16;"), "15/12/2026;10:20:30;")
+            Dim resposta(99) As Byte
+            integracao.ReceiveTimeout = 5000
+            Dim lidos As Integer = integracao.GetStream().Read(resposta, 0, resposta.Length)
+            Assert.Equal(Chr(2) & "9999;15/12/2026;10:20:30" & Chr(3), Text.Encoding.Default.GetString(resposta, 0, lidos))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PasswordIsChangedThroughItsWindow()
         SemEsperar(Sub() Principal().btnsenha.PerformClick())
         Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmAlteraSenha.Visible)))
@@ -195,6 +208,32 @@ Public Class DesktopJobTests
         Assert.EndsWith("_00000077", registro.Split(";"c)(7))
         Servidor.Responde(registro, "99;")
         Assert.True(Aguarda(Function() IO.Directory.Exists(pasta) AndAlso IO.Directory.GetFiles(pasta, "*.mp3").Length > antes, 20))
+    End Sub
+
+    <Fact>
+    Public Sub NAudioRecordedCallBecomesAnMp3AndARecord()
+        Dim pasta As String = IO.Path.Combine("/tmp/gravacoes", Now.ToString("yyyy-MM"), "Ligacoes")
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.AudioPlugInWindows = 0
+               End Sub)
+        Try
+            Servidor.Esquece()
+            Servidor.Envia("0;2;66;1133334444;201;;1133334444;Atendimento;1;78;")
+            Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;1;78;")
+            Assert.True(Aguarda(Function() NaTela(Function() varCliente.GravacaoIniciada)))
+            Threading.Thread.Sleep(1000)
+            Servidor.Envia("0;2;0;;;;;;0;78;")
+            Dim registro As String = Servidor.Espera("18;", 10)
+            Assert.EndsWith("_00000078", registro.Split(";"c)(7))
+            Servidor.Responde(registro, "98;")
+            Assert.True(Aguarda(Function() IO.Directory.Exists(pasta) AndAlso IO.Directory.GetFiles(pasta, "*_00000078.mp3").Length > 0, 20))
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.AudioPlugInWindows = 1
+                   End Sub)
+        End Try
     End Sub
 
     <Fact>
