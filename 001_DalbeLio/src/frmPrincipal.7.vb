@@ -363,9 +363,10 @@ Partial Public Class frmPrincipal
         sPacote = Chr(3) & "16" & ";" & lngNSU & ";" & Chr(7)
         EnviaPacote(sPacote)
 
-        ' Polls six times at 300 ms (about 1.8 s) without pumping messages. Returns -1 if no time
-        ' arrived.
+        ' Polls six times at 300 ms (about 1.8 s), letting the reply (queued to this UI thread) be
+        ' handled in between, as the transfer permission's wait does. Returns -1 if no time arrived.
         While varCliente.HoraServidor = ""
+            Application.DoEvents()
             Thread.Sleep(300)
             intRepeteVerificacao = intRepeteVerificacao + 1
             If intRepeteVerificacao > 5 Then
