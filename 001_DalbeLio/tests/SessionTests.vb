@@ -302,4 +302,65 @@ Public Class DesktopJobTests
             Assert.Equal(0, filho.ExitCode)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub InformationAgendaAndExtensionListWindowsOpen()
+        Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.ModuloWEB = "http://127.0.0.1/cti/"
+                   parametros.AtivarLOG = 1
+               End Sub)
+        Try
+            NaTela(Sub()
+                       Clica("btninformacao_Click", Principal().btnInformacao)
+                       Clica("btnagenda_Click", Principal().btnagenda)
+                       ' "/" with no number typed: the extension list
+                       Principal().txtAssinante.Text = ""
+                       Principal().GetType().GetMethod("frmPrincipal_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal(), New KeyPressEventArgs("/"c)})
+                   End Sub)
+            Assert.True(NaTela(Function() Formularios.frmModuloWeb.Visible))
+            Assert.True(NaTela(Function() Formularios.frmWebAgenda.Visible))
+            Assert.True(NaTela(Function() Application.OpenForms.OfType(Of frmWebForm).Any(Function(f) f.Visible And f.Text = UCase(AGENTE_TIP_Toolagendainterna))))
+            Assert.Contains("WEB_VerInformacao => http://127.0.0.1/cti/att_phoenix.php", IO.File.ReadAllText(log))
+        Finally
+            NaTela(Sub()
+                       Formularios.frmModuloWeb.Hide()
+                       Formularios.frmWebAgenda.Hide()
+                       For Each f As frmWebForm In Application.OpenForms.OfType(Of frmWebForm).ToList()
+                           f.Hide()
+                       Next
+                       Dim parametros As New clsParametros
+                       parametros.AtivarLOG = 0
+                   End Sub)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PauseRequestGoesToTheSupervisionPage()
+        Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.ModuloWEB = "http://127.0.0.1/cti/"
+                   parametros.AtivarLOG = 1
+                   parametros.SolicitarPausa = True
+               End Sub)
+        Try
+            Servidor.Esquece()
+            NaTela(Sub()
+                       Formularios.frmMotivoPausa.Show()
+                       Formularios.frmMotivoPausa.lsvMotivos.Items(0).Selected = True
+                   End Sub)
+            SemEsperar(Sub() Formularios.frmMotivoPausa.GetType().GetMethod("cmdDiscar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Formularios.frmMotivoPausa, New Object() {Nothing, EventArgs.Empty}))
+            Assert.NotNull(Mensagem("Monitoramento CTI"))
+            Assert.Contains("&SP=1&CG=1&CA=1&AP=maria", IO.File.ReadAllText(log))
+            Assert.EndsWith(";0", Servidor.Espera("4;"))
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.AtivarLOG = 0
+                       parametros.SolicitarPausa = False
+                   End Sub)
+        End Try
+    End Sub
 End Class
