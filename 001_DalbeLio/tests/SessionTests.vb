@@ -304,7 +304,7 @@ Public Class DesktopJobTests
     End Sub
 
     <Fact>
-    Public Sub InformationAgendaAndExtensionListWindowsOpen()
+    Public Sub InformationAgendaExtensionListAndReportWindowsOpen()
         Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
         NaTela(Sub()
                    Dim parametros As New clsParametros
@@ -318,10 +318,13 @@ Public Class DesktopJobTests
                        ' "/" with no number typed: the extension list
                        Principal().txtAssinante.Text = ""
                        Principal().GetType().GetMethod("frmPrincipal_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal(), New KeyPressEventArgs("/"c)})
+                       ' "," the calls report
+                       Principal().GetType().GetMethod("frmPrincipal_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal(), New KeyPressEventArgs(","c)})
                    End Sub)
             Assert.True(NaTela(Function() Formularios.frmModuloWeb.Visible))
             Assert.True(NaTela(Function() Formularios.frmWebAgenda.Visible))
             Assert.True(NaTela(Function() Application.OpenForms.OfType(Of frmWebForm).Any(Function(f) f.Visible And f.Text = UCase(AGENTE_TIP_Toolagendainterna))))
+            Assert.True(NaTela(Function() Application.OpenForms.OfType(Of frmWebForm).Any(Function(f) f.Visible And f.Text.StartsWith("RELAT"))))
             Assert.Contains("WEB_VerInformacao => http://127.0.0.1/cti/att_phoenix.php", IO.File.ReadAllText(log))
         Finally
             NaTela(Sub()
