@@ -25,7 +25,7 @@ Public Class DesktopJobTests
     End Function
 
     ''' <summary>Runs a button's Click handler of the main window, as its click does.</summary>
-    Private Shared Sub Clica(ByVal tratador As String, ByVal botao As Control)
+    Private Shared Sub Clica(ByVal tratador As String, ByVal botao As Object)
         Principal().GetType().GetMethod(tratador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {botao, EventArgs.Empty})
     End Sub
 
@@ -365,5 +365,57 @@ Public Class DesktopJobTests
                        parametros.SolicitarPausa = False
                    End Sub)
         End Try
+    End Sub
+
+    ''' <summary>A key of the main window, as the user types it there.</summary>
+    Private Shared Sub Tecla(ByVal tecla As Char)
+        Principal().GetType().GetMethod("frmPrincipal_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal(), New KeyPressEventArgs(tecla)})
+    End Sub
+
+    <Fact>
+    Public Sub InternalDialAndRedialFromTheKeys()
+        Servidor.Envia("0;2;0;;;;;;0;0;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblMensagem.Text) = AGENTE_MSG_RAMAL_LIVRE))
+        Servidor.Esquece()
+        NaTela(Sub()
+                   Principal().txtAssinante.Text = "202"
+                   Tecla("-"c)
+               End Sub)
+        Assert.EndsWith(";0;" & Chr(254) & "202;", Servidor.Espera("10;"))
+        NaTela(Sub()
+                   Principal().txtAssinante.Text = ""
+                   Tecla("."c)
+               End Sub)
+        Assert.EndsWith(";0;" & Chr(254) & "202;", Servidor.Espera("10;"))
+    End Sub
+
+    <Fact>
+    Public Sub ExternalDialTakesTheLineThenDialsWithTheCarrier()
+        Servidor.Envia("0;2;0;;;;;;0;0;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblMensagem.Text) = AGENTE_MSG_RAMAL_LIVRE))
+        Servidor.Esquece()
+        NaTela(Sub() Principal().txtAssinante.Text = "01133334444")
+        SemEsperar(Sub() Tecla("+"c))
+        Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
+        ' the exchange gives the line (dialling)
+        Servidor.Envia("0;2;16;;;;;;0;0;")
+        ' carrier 21 from the login goes after the leading zero
+        Assert.EndsWith(";0;" & Chr(255) & ";1;0211133334444;", Servidor.Espera("9;", 8))
+        Servidor.Envia("0;2;0;;;;;;0;0;")
+    End Sub
+
+    <Fact>
+    Public Sub PickUpAndConferenceSendTheirKeys()
+        Servidor.Esquece()
+        NaTela(Sub()
+                   Principal().txtAssinante.Text = ""
+                   Tecla("*"c)
+               End Sub)
+        Assert.Equal(Chr(254) & "55", Servidor.Espera("9;").Split(";"c)(3))
+        NaTela(Sub() Clica("toolConferencia_Click", Principal().toolConferencia))
+        Dim conferencia As String = Servidor.Espera("9;").Split(";"c)(3)
+        Assert.Equal(Chr(252) & "7", conferencia)
+        NaTela(Sub() Clica("toolConferencia_Click", Principal().toolConferencia))
+        Assert.Equal(Chr(252) & "0", Servidor.Espera("9;").Split(";"c)(3))
     End Sub
 End Class
