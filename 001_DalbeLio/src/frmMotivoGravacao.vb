@@ -190,7 +190,9 @@ Public Class frmMotivoGravacao
     End Sub
 
     Private Sub cmdsair_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdsair.Disposed
-        Me.Dispose()
+        ' Not while the form itself is being disposed (which disposes cmdsair): .NET ignores that
+        ' second Dispose, Mono re-enters it without end.
+        If Not Me.Disposing Then Me.Dispose()
     End Sub
 
     Private Sub btngravar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btngravar.Click

@@ -18,6 +18,12 @@ End Class
 Public Class DesktopJobTests
     Public Sub New()
         ClienteDeTeste.Entra()
+        ' the web module is off unless a test turns it on: no page loads here, and the timers'
+        ' background queries would wait for one
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.ModuloWEB = ""
+               End Sub)
     End Sub
 
     Private Shared Function Principal() As Global.DalbeLio.frmPrincipal
@@ -417,5 +423,27 @@ Public Class DesktopJobTests
         Assert.Equal(Chr(252) & "7", conferencia)
         NaTela(Sub() Clica("toolConferencia_Click", Principal().toolConferencia))
         Assert.Equal(Chr(252) & "0", Servidor.Espera("9;").Split(";"c)(3))
+    End Sub
+
+    <Fact>
+    Public Sub CallRecordedWithTheReasonChosen()
+        Servidor.Envia("0;2;66;1133334444;201;;1133334444;Atendimento;0;79;")
+        Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;79;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblCodAtendimento.Text) = "79"))
+        Servidor.Esquece()
+        SemEsperar(Sub() Clica("Toolregistrar_ligacao_Click", Principal().Toolregistrar_ligacao))
+        Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmMotivoGravacao.Visible AndAlso Formularios.frmMotivoGravacao.lsvMotivos.Items.Count = 2)))
+        NaTela(Sub()
+                   Formularios.frmMotivoGravacao.lsvMotivos.SelectedItems.Clear()
+                   Formularios.frmMotivoGravacao.lsvMotivos.Items(1).Selected = True
+                   Formularios.frmMotivoGravacao.GetType().GetMethod("btngravar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Formularios.frmMotivoGravacao, New Object() {Nothing, EventArgs.Empty})
+               End Sub)
+        Assert.True(Aguarda(Function() NaTela(Function() varCliente.GravacaoIniciada)))
+        Threading.Thread.Sleep(1000)
+        Servidor.Envia("0;2;0;;;;;;0;79;")
+        Dim registro() As String = Servidor.Espera("18;", 10).Split(";"c)
+        ' the reason chosen (2, Contestacao)
+        Assert.Equal("2", registro(2))
+        Servidor.Responde(String.Join(";", registro), "97;")
     End Sub
 End Class
