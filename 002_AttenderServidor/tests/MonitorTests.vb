@@ -62,8 +62,9 @@ Public Class MonitorTests
     <Fact>
     Public Sub MonitorWritesSettingsAndReconnectsTheExchange()
         Envia(31, "QtdeFila=21" & vbCrLf & "RamalControle=105")
-        Assert.True(Aguarda(Function() New clsParametro().QtdeFila = 21))
-        Assert.Equal("105", New clsParametro().RamalControle.ToString)
+        ' each line is written in turn: the last one shows the packet done
+        Assert.True(Aguarda(Function() New clsParametro().RamalControle.ToString = "105"))
+        Assert.Equal(21, New clsParametro().QtdeFila)
         Envia(7)
         Assert.NotNull(Recebe(7))
         Assert.True(Aguarda(Function() Dispositivo("201").CTI.bAssociate And Dispositivo("201").crossref <> ""))
