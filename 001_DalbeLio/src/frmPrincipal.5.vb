@@ -23,8 +23,9 @@ Partial Public Class frmPrincipal
             If Me.Parametros.TipoIntegracao = 0 Then
                 If Not IsNothing(SocketIntegracao) Then
                     If SocketIntegracao.Connected Then
-                        ' Frame format: Chr(2), type "1;", field 11, ";", the number, Chr(3).
-                        EnviaIntegracao(Chr(2) & "1;" & colPacote(11) & ";" & Trim(colPacote(7)) & Chr(3))
+                        ' Frame format: Chr(2), type "1;", field 11 (empty when the server sent
+                        ' none), ";", the number, Chr(3).
+                        EnviaIntegracao(Chr(2) & "1;" & If(colPacote.Count > 10, colPacote(11), "") & ";" & Trim(colPacote(7)) & Chr(3))
                     End If
                 End If
             ElseIf Me.Parametros.TipoIntegracao = 1 Then
@@ -307,9 +308,9 @@ Partial Public Class frmPrincipal
             If Me.Parametros.TipoIntegracao = 0 Then
                 If Not IsNothing(SocketIntegracao) Then
                     If SocketIntegracao.Connected Then
-                        ' External calls send packet field 11 as the service; internal calls send
-                        ' "0".
-                        EnviaIntegracao(Chr(2) & "1;" & colPacote(11) & ";" & Me.txtAssinante.Text & Chr(3))
+                        ' External calls send packet field 11 (empty when the server sent none);
+                        ' internal calls send "0".
+                        EnviaIntegracao(Chr(2) & "1;" & If(colPacote.Count > 10, colPacote(11), "") & ";" & Me.txtAssinante.Text & Chr(3))
                     End If
                 End If
             ElseIf Me.Parametros.TipoIntegracao = 1 Then

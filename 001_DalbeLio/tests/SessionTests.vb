@@ -446,4 +446,54 @@ Public Class DesktopJobTests
         Assert.Equal("2", registro(2))
         Servidor.Responde(String.Join(";", registro), "97;")
     End Sub
+
+    Private Shared Sub Escreve(ByVal integracao As Net.Sockets.TcpClient, ByVal comando As String)
+        Dim bytes() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & comando & Chr(3))
+        integracao.GetStream().Write(bytes, 0, bytes.Length)
+    End Sub
+
+    <Fact>
+    Public Sub IntegrationPortDialsHangsUpAndTellsOfTheRing()
+        Servidor.Envia("0;2;0;;;;;;0;0;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().lblMensagem.Text) = AGENTE_MSG_RAMAL_LIVRE))
+        Servidor.Esquece()
+        Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
+            Escreve(integracao, "4;202;-1")
+            Assert.EndsWith(";0;" & Chr(254) & "202;", Servidor.Espera("10;"))
+            Escreve(integracao, "2;-1")
+            Assert.Equal(Chr(253), Servidor.Espera("9;").Split(";"c)(3))
+            Servidor.Envia("0;2;66;1133334444;201;;1133334444;Atendimento;0;81;")
+            Dim resposta(199) As Byte
+            integracao.ReceiveTimeout = 5000
+            Dim aviso As String = Text.Encoding.Default.GetString(resposta, 0, integracao.GetStream().Read(resposta, 0, resposta.Length))
+            Assert.Equal(Chr(2) & "1;;1133334444" & Chr(3), aviso)
+        End Using
+        Servidor.Envia("0;2;0;;;;;;0;81;")
+    End Sub
+
+    <Fact>
+    Public Sub FileIntegrationTellsOfTheRingAndAnswers()
+        Dim pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "integracao_teste")
+        IO.Directory.CreateDirectory(pasta)
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.URLIntegracao = pasta
+                   parametros.TipoIntegracao = 2
+               End Sub)
+        Try
+            Servidor.Envia("0;2;66;1144445555;201;;1144445555;Atendimento;0;82;")
+            Assert.True(Aguarda(Function() IO.File.Exists(IO.Path.Combine(pasta, "le.tmp"))))
+            Assert.StartsWith("1144445555", IO.File.ReadAllText(IO.Path.Combine(pasta, "le.tmp")))
+            Servidor.Esquece()
+            IO.File.WriteAllText(IO.Path.Combine(pasta, "la.txt"), "")
+            Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
+            Assert.False(IO.File.Exists(IO.Path.Combine(pasta, "la.txt")))
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.TipoIntegracao = 0
+                   End Sub)
+            Servidor.Envia("0;2;0;;;;;;0;82;")
+        End Try
+    End Sub
 End Class
