@@ -496,4 +496,46 @@ Public Class DesktopJobTests
             Servidor.Envia("0;2;0;;;;;;0;82;")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CompactViewAndTimeLabelToggleFromTheirLabels()
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.TelaUsuario = 0
+               End Sub)
+        Dim inteira As Integer = NaTela(Function() Principal().Height)
+        NaTela(Sub() Clica("lblEstadoAgente_Click", Principal().lblEstadoAgente))
+        Assert.Equal(NaTela(Function() Principal().grestadoramal.Height + 27), NaTela(Function() Principal().Height))
+        NaTela(Sub() Clica("lblEstadoAgente_Click", Principal().lblEstadoAgente))
+        Assert.True(NaTela(Function() Principal().Height) > 200)
+        Assert.Equal(inteira, NaTela(Function() Principal().Height))
+        NaTela(Sub()
+                   Principal().lblTempo.Text = "Tempo Ramal:"
+                   Clica("lblTempo_Click", Principal().lblTempo)
+               End Sub)
+        Assert.Equal("Tempo Pausa:", NaTela(Function() Principal().lblTempo.Text))
+    End Sub
+
+    <Fact>
+    Public Sub HoldParksTheCallInAPauseAndRetrieveTakesItBack()
+        ' the agent is out of pause (as when a call is routed to her)
+        NaTela(Sub() Principal().EstadoAgenteLivre())
+        Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;83;")
+        Assert.True(Aguarda(Function() NaTela(Function() varCliente.EstadoRamal) = "129"))
+        Servidor.Esquece()
+        SemEsperar(Sub() Clica("toolRetencao_Click", Principal().toolRetencao))
+        ' the hold puts the agent in a productive pause first
+        Dim pausa As String = Servidor.Espera("5;")
+        Assert.EndsWith(";1;0;", pausa)
+        Servidor.Responde(pausa, "1;")
+        ' the hold's announcement (Retencao) marked R, the park
+        Assert.Equal("R", Servidor.Espera("9;").Split(";"c)(5))
+        SemEsperar(Sub() Clica("toolRetencao_Click", Principal().toolRetencao))
+        ' Captura & Retencao & "9" marked C, the retrieve
+        Assert.Equal("C", Servidor.Espera("9;").Split(";"c)(5))
+        Dim fim As String = Servidor.Espera("5;")
+        Assert.EndsWith(";0;0;", fim)
+        Servidor.Responde(fim, "0;")
+        Servidor.Envia("0;2;0;;;;;;0;83;")
+    End Sub
 End Class
