@@ -538,4 +538,24 @@ Public Class DesktopJobTests
         Servidor.Responde(fim, "0;")
         Servidor.Envia("0;2;0;;;;;;0;83;")
     End Sub
+
+    <Fact>
+    Public Sub EveryExtensionStateShowsItsOwnText()
+        Dim livre As String = AGENTE_MSG_RAMAL_LIVRE
+        Dim textos As New Dictionary(Of Integer, String)
+        For Each estado As Integer In {1, 2, 3, 16, 17, 32, 33, 35, 36, 64, 65, 66, 67, 68, 71, 72, 128, 129, 130, 131, 132, 134, 193, 194}
+            Servidor.Envia("0;2;0;;;;;;0;0;")
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().lblMensagem.Text) = livre))
+            Servidor.Envia("0;2;" & estado & ";201;202;;1133334444;Atendimento;0;0;")
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().lblMensagem.Text) <> livre), "estado " & estado)
+            textos(estado) = NaTela(Function() Principal().lblMensagem.Text)
+        Next
+        ' 133, the internal conference, keeps the call's text and marks the conference button
+        Servidor.Envia("0;2;133;201;202;;1133334444;Atendimento;0;0;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().toolConferencia.Checked)))
+        NaTela(Sub() Principal().toolConferencia.Checked = False)
+        Servidor.Envia("0;2;0;;;;;;0;0;")
+        Assert.Equal(AGENTE_MSG_LIGACAO_EXTERNA, textos(66))
+        Assert.Equal(AGENTE_MSG_OCUPADO_EXTERNA, textos(129))
+    End Sub
 End Class
