@@ -11,6 +11,8 @@ Public Class SessionTests
         Assert.Equal("/tmp/gravacoes/\", NaTela(Function() varCliente.CaminhoGravacaoAudio))
         Assert.Equal(2, NaTela(Function() varCliente.MotivoPausaProdutiva.Count))
         Assert.Equal("Draravo", NaTela(Function() varCliente.Modelo))
+        ' the texts follow the machine's region (pt_BR here)
+        Assert.Equal("RAMAL LIVRE", AGENTE_MSG_RAMAL_LIVRE)
     End Sub
 End Class
 
@@ -557,5 +559,27 @@ Public Class DesktopJobTests
         Servidor.Envia("0;2;0;;;;;;0;0;")
         Assert.Equal(AGENTE_MSG_LIGACAO_EXTERNA, textos(66))
         Assert.Equal(AGENTE_MSG_OCUPADO_EXTERNA, textos(129))
+    End Sub
+
+    <Fact>
+    Public Sub UrlIntegrationOpensTheAddressOfTheRing()
+        Dim atalho As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp.url")
+        IO.File.Delete(atalho)
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.URLIntegracao = "http://127.0.0.1/crm"
+                   parametros.TipoIntegracao = 1
+               End Sub)
+        Try
+            Servidor.Envia("0;2;66;1155556666;201;;1155556666;Atendimento;0;84;")
+            Assert.True(Aguarda(Function() IO.File.Exists(atalho)))
+            Assert.Contains("URL=http://127.0.0.1/crm?telefone=1155556666&matricula=1001&datainicio=" & Now.ToString("yyyy-MM-dd"), IO.File.ReadAllText(atalho))
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.TipoIntegracao = 0
+                   End Sub)
+            Servidor.Envia("0;2;0;;;;;;0;84;")
+        End Try
     End Sub
 End Class
