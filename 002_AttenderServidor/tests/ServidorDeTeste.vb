@@ -170,10 +170,15 @@ Friend Class Agente
         cliente.Close()
         If Apelido <> "" Then
             ServidorDeTeste.Aguarda(Function()
-                                        For Each p As clsProcesso In colProcesso.Cast(Of clsProcesso).ToList()
-                                            If p.Apelido = Apelido Then Return False
-                                        Next
-                                        Return True
+                                        Try
+                                            For Each p As clsProcesso In colProcesso.Cast(Of clsProcesso).ToList()
+                                                If p.Apelido = Apelido Then Return False
+                                            Next
+                                            Return True
+                                        Catch ex As ArgumentOutOfRangeException
+                                            ' the server changed the list while it was read: look again
+                                            Return False
+                                        End Try
                                     End Function)
         End If
     End Sub
