@@ -49,7 +49,9 @@ Friend Module ClienteDeTeste
                                                                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                                                              If f.GetType().Name = "MessageBoxForm" Then
                                                                                  SyncLock Mensagens
-                                                                                     Mensagens.Add(String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & f.Text)
+                                                                                     ' Mono's message box draws its text: it is kept in a field of its own
+                                                                                     Dim texto As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                                                                     Mensagens.Add(String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & f.Text & " " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
                                                                                  End SyncLock
                                                                                  ' the first button answers: OK or Yes
                                                                                  Dim primeiro As Button = f.Controls.OfType(Of Button).OrderBy(Function(b) b.Left).FirstOrDefault()

@@ -582,4 +582,25 @@ Public Class DesktopJobTests
             Servidor.Envia("0;2;0;;;;;;0;84;")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LoginRefusalsShowTheirMessages()
+        Dim esperadas As New Dictionary(Of Integer, String) From {
+            {2, LOGIN_MSG_Informações_Inválida}, {3, LOGIN_MSG_LoginErrado}, {4, LOGIN_MSG_Login_Desativado},
+            {5, LOGIN_MSG_Horario_Login}, {8, LOGIN_MSG_Ramal_1 & "201"}, {10, LOGIN_MSG_Usuários_permitidos},
+            {99, LOGIN_MSG_ValidaçãoLog}, {12, LOGIN_MSG_Status}}
+        Try
+            For Each codigo As Integer In esperadas.Keys
+                Dim resposta As New Collection
+                resposta.Add("1")
+                resposta.Add("0")
+                resposta.Add(CStr(codigo))
+                SemEsperar(Sub() Formularios.frmLogin.RecebePacoteLogin(resposta))
+                Assert.NotEqual("", esperadas(codigo))
+                Assert.NotNull(Mensagem(esperadas(codigo)))
+            Next
+        Finally
+            NaTela(Sub() Formularios.frmLogin.Hide())
+        End Try
+    End Sub
 End Class
