@@ -61,6 +61,8 @@ Public Class MonitorTests
 
     <Fact>
     Public Sub MonitorWritesSettingsAndReconnectsTheExchange()
+        Dim antes As New clsParametro
+        antes.RamalControle = "100"
         Envia(31, "QtdeFila=21" & vbCrLf & "RamalControle=105")
         ' each line is written in turn: the last one shows the packet done
         Assert.True(Aguarda(Function() New clsParametro().RamalControle.ToString = "105"))
