@@ -484,8 +484,15 @@ Public Class DesktopJobTests
                End Sub)
         Try
             Servidor.Envia("0;2;66;1144445555;201;;1144445555;Atendimento;0;82;")
-            Assert.True(Aguarda(Function() IO.File.Exists(IO.Path.Combine(pasta, "le.tmp"))))
-            Assert.StartsWith("1144445555", IO.File.ReadAllText(IO.Path.Combine(pasta, "le.tmp")))
+            Dim lido As String = ""
+            Aguarda(Function()
+                        Try
+                            lido = IO.File.ReadAllText(IO.Path.Combine(pasta, "le.tmp"))
+                        Catch ex As IO.IOException
+                        End Try
+                        Return lido <> ""
+                    End Function)
+            Assert.StartsWith("1144445555", lido)
             Servidor.Esquece()
             IO.File.WriteAllText(IO.Path.Combine(pasta, "la.txt"), "")
             Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
@@ -572,8 +579,15 @@ Public Class DesktopJobTests
                End Sub)
         Try
             Servidor.Envia("0;2;66;1155556666;201;;1155556666;Atendimento;0;84;")
-            Assert.True(Aguarda(Function() IO.File.Exists(atalho)))
-            Assert.Contains("URL=http://127.0.0.1/crm?telefone=1155556666&matricula=1001&datainicio=" & Now.ToString("yyyy-MM-dd"), IO.File.ReadAllText(atalho))
+            Dim lido As String = ""
+            Aguarda(Function()
+                        Try
+                            lido = IO.File.ReadAllText(atalho)
+                        Catch ex As IO.IOException
+                        End Try
+                        Return lido.Contains("URL=")
+                    End Function)
+            Assert.Contains("URL=http://127.0.0.1/crm?telefone=1155556666&matricula=1001&datainicio=" & Now.ToString("yyyy-MM-dd"), lido)
         Finally
             NaTela(Sub()
                        Dim parametros As New clsParametros
