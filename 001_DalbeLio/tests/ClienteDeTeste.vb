@@ -145,6 +145,19 @@ Friend Module ClienteDeTeste
                 End Function, segundos)
         Return achada
     End Function
+
+    ''' <summary>What a file the desktop writes holds once the desktop has closed it, or "".</summary>
+    Public Function LidoAoFechar(ByVal caminho As String) As String
+        Dim lido As String = ""
+        Aguarda(Function()
+                    Try
+                        lido = IO.File.ReadAllText(caminho)
+                    Catch ex As IO.IOException
+                    End Try
+                    Return lido <> ""
+                End Function)
+        Return lido
+    End Function
 End Module
 
 ''' <summary>The server's side of the desktop's socket: STX/BEL frames both ways.</summary>

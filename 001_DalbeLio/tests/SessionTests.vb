@@ -246,12 +246,7 @@ Public Class DesktopJobTests
 
     <Fact>
     Public Sub WebWindowsNavigateToTheAddressesTheyBuild()
-        Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
-        NaTela(Sub()
-                   Dim parametros As New clsParametros
-                   parametros.ModuloWEB = "http://127.0.0.1/cti/"
-                   parametros.AtivarLOG = 1
-               End Sub)
+        Dim log As String = LogDaWeb()
         Try
             Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;88;")
             Assert.True(Aguarda(Function() NaTela(Function() Principal().lblCodAtendimento.Text) = "88"))
@@ -313,21 +308,16 @@ Public Class DesktopJobTests
 
     <Fact>
     Public Sub InformationAgendaExtensionListAndReportWindowsOpen()
-        Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
-        NaTela(Sub()
-                   Dim parametros As New clsParametros
-                   parametros.ModuloWEB = "http://127.0.0.1/cti/"
-                   parametros.AtivarLOG = 1
-               End Sub)
+        Dim log As String = LogDaWeb()
         Try
             NaTela(Sub()
                        Clica("btninformacao_Click", Principal().btnInformacao)
                        Clica("btnagenda_Click", Principal().btnagenda)
                        ' "/" with no number typed: the extension list
                        Principal().txtAssinante.Text = ""
-                       Principal().GetType().GetMethod("frmPrincipal_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal(), New KeyPressEventArgs("/"c)})
+                       Tecla("/"c)
                        ' "," the calls report
-                       Principal().GetType().GetMethod("frmPrincipal_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal(), New Object() {Principal(), New KeyPressEventArgs(","c)})
+                       Tecla(","c)
                    End Sub)
             Assert.True(NaTela(Function() Formularios.frmModuloWeb.Visible))
             Assert.True(NaTela(Function() Formularios.frmWebAgenda.Visible))
@@ -349,11 +339,9 @@ Public Class DesktopJobTests
 
     <Fact>
     Public Sub PauseRequestGoesToTheSupervisionPage()
-        Dim log As String = NaTela(Function() IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log"))
+        Dim log As String = LogDaWeb()
         NaTela(Sub()
                    Dim parametros As New clsParametros
-                   parametros.ModuloWEB = "http://127.0.0.1/cti/"
-                   parametros.AtivarLOG = 1
                    parametros.SolicitarPausa = True
                End Sub)
         Try
@@ -374,6 +362,16 @@ Public Class DesktopJobTests
                    End Sub)
         End Try
     End Sub
+
+    ''' <summary>The web module at a loopback address and the desktop's own log on; the log's path.</summary>
+    Private Shared Function LogDaWeb() As String
+        Return NaTela(Function()
+                          Dim parametros As New clsParametros
+                          parametros.ModuloWEB = "http://127.0.0.1/cti/"
+                          parametros.AtivarLOG = 1
+                          Return IO.Path.Combine(Application.StartupPath, "log_" & Now.ToString("yyyy_MM_dd_HH") & ".log")
+                      End Function)
+    End Function
 
     ''' <summary>A key of the main window, as the user types it there.</summary>
     Private Shared Sub Tecla(ByVal tecla As Char)
@@ -484,15 +482,7 @@ Public Class DesktopJobTests
                End Sub)
         Try
             Servidor.Envia("0;2;66;1144445555;201;;1144445555;Atendimento;0;82;")
-            Dim lido As String = ""
-            Aguarda(Function()
-                        Try
-                            lido = IO.File.ReadAllText(IO.Path.Combine(pasta, "le.tmp"))
-                        Catch ex As IO.IOException
-                        End Try
-                        Return lido <> ""
-                    End Function)
-            Assert.StartsWith("1144445555", lido)
+            Assert.StartsWith("1144445555", LidoAoFechar(IO.Path.Combine(pasta, "le.tmp")))
             Servidor.Esquece()
             IO.File.WriteAllText(IO.Path.Combine(pasta, "la.txt"), "")
             Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
@@ -579,15 +569,7 @@ Public Class DesktopJobTests
                End Sub)
         Try
             Servidor.Envia("0;2;66;1155556666;201;;1155556666;Atendimento;0;84;")
-            Dim lido As String = ""
-            Aguarda(Function()
-                        Try
-                            lido = IO.File.ReadAllText(atalho)
-                        Catch ex As IO.IOException
-                        End Try
-                        Return lido.Contains("URL=")
-                    End Function)
-            Assert.Contains("URL=http://127.0.0.1/crm?telefone=1155556666&matricula=1001&datainicio=" & Now.ToString("yyyy-MM-dd"), lido)
+            Assert.Contains("URL=http://127.0.0.1/crm?telefone=1155556666&matricula=1001&datainicio=" & Now.ToString("yyyy-MM-dd"), LidoAoFechar(atalho))
         Finally
             NaTela(Sub()
                        Dim parametros As New clsParametros

@@ -339,21 +339,22 @@ Module Central
         Evento(c.Chamador, &HA3, Con(c.Id, c.Chamador), Disp(&H63, numero), Disp(&H61, c.Chamador), Disp(&H62, numero), Estado(3), Causa(22))
     End Sub
 
-    Private Sub LigaDeFora(ByVal numero As String, ByVal ramal As String)
-        Dim c As Chamada = Nova(numero, ramal)
+    ''' <summary>A call from an outside number, come in on a trunk.</summary>
+    Private Function DeFora(ByVal numero As String, ByVal destino As String) As Chamada
+        Dim c As Chamada = Nova(numero, destino)
         c.Entrante = True
         c.Tronco = Tronco()
         c.Partes.Add(New Parte With {.Nome = numero, .Estado = 3})
         c.Partes.Add(New Parte With {.Nome = c.Tronco, .Estado = 3})
-        Toca(c, ramal)
+        Return c
+    End Function
+
+    Private Sub LigaDeFora(ByVal numero As String, ByVal ramal As String)
+        Toca(DeFora(numero, ramal), ramal)
     End Sub
 
     Private Sub Fila(ByVal numero As String, ByVal servico As String)
-        Dim c As Chamada = Nova(numero, servico)
-        c.Entrante = True
-        c.Tronco = Tronco()
-        c.Partes.Add(New Parte With {.Nome = numero, .Estado = 3})
-        c.Partes.Add(New Parte With {.Nome = c.Tronco, .Estado = 3})
+        Dim c As Chamada = DeFora(numero, servico)
         c.Partes.Add(New Parte With {.Nome = servico, .Estado = 5})
         Evento(c.Tronco, &HAA, Con(c.Id, c.Tronco), Disp(&H63, servico), Disp(&H61, numero), Disp(&H62, servico), Estado(5), Causa(42)) ' queued
     End Sub
