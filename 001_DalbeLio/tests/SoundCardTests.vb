@@ -25,12 +25,14 @@ Public Class SoundCardTests
 
     <Fact>
     Public Sub DeviceListOffersTheInputDevice()
-        Assert.Equal(1, NaTela(Function()
-                                   Dim combo As New System.Windows.Forms.ComboBox
-                                   Dim parametros As New clsParametros
-                                   parametros.ListDevice(combo)
-                                   Return combo.Items.Count
-                               End Function))
+        Dim nomes As Object() = NaTela(Function()
+                                           Dim combo As New System.Windows.Forms.ComboBox
+                                           Dim parametros As New clsParametros
+                                           parametros.ListDevice(combo)
+                                           Return combo.Items.Cast(Of Object).ToArray()
+                                       End Function)
+        Assert.Single(nomes)
+        Assert.StartsWith("Entrada", CStr(nomes(0)))
     End Sub
 
 End Class

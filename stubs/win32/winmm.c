@@ -30,11 +30,14 @@ int waveInGetNumDevs(void) { return 1; }
 
 int waveInGetDevCapsA(intptr_t id, WAVEINCAPSA *caps, int size) {
     if (id != 0 && id != -1) return MMSYSERR_BADDEVICEID;
-    if (!caps || size < (int)sizeof(WAVEINCAPSA)) return MMSYSERR_NOERROR;
-    memset(caps, 0, sizeof *caps);
-    caps->wMid = 1; caps->wPid = 1; caps->vDriverVersion = 0x0100;
-    strcpy(caps->szPname, "Entrada de audio (stand-in)");
-    caps->dwFormats = 0xFFF; caps->wChannels = 2;
+    WAVEINCAPSA c;
+    if (!caps || size <= 0) return MMSYSERR_NOERROR;
+    memset(&c, 0, sizeof c);
+    c.wMid = 1; c.wPid = 1; c.vDriverVersion = 0x0100;
+    strcpy(c.szPname, "Entrada de audio (stand-in)");
+    c.dwFormats = 0xFFF; c.wChannels = 2;
+    /* as winmm: as much of the structure as the caller's size allows */
+    memcpy(caps, &c, size < (int)sizeof c ? (size_t)size : sizeof c);
     return MMSYSERR_NOERROR;
 }
 int waveInGetDevCaps(intptr_t id, WAVEINCAPSA *caps, int size) { return waveInGetDevCapsA(id, caps, size); }
