@@ -183,7 +183,7 @@ Partial Class frmPrincipal
         'grteclado: as duas barras de botões do telefone
         '
         Me.grteclado.Location = New System.Drawing.Point(2, 223)
-        Me.grteclado.Size = New System.Drawing.Size(400, 50)
+        Me.grteclado.Size = New System.Drawing.Size(400, 90)
         Me.grteclado.Name = "grteclado"
         Me.grteclado.Controls.AddRange(New System.Windows.Forms.Control() {Me.ToolStrip1, Me.ToolStrip2})
         Me.ToolStrip1.Dock = System.Windows.Forms.DockStyle.None
@@ -195,7 +195,7 @@ Partial Class frmPrincipal
         Me.ToolStrip2.Dock = System.Windows.Forms.DockStyle.None
         Me.ToolStrip2.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
         Me.ToolStrip2.ImageScalingSize = New System.Drawing.Size(24, 24)
-        Me.ToolStrip2.Location = New System.Drawing.Point(200, 16)
+        Me.ToolStrip2.Location = New System.Drawing.Point(4, 52)
         Me.ToolStrip2.Name = "ToolStrip2"
         Me.ToolStrip2.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.toolRetencao, Me.Toolregistrar_ligacao, Me.Toolapoiosupervisor, Me.toolPausaProdutiva, Me.Toolcaptura})
         Me.toolGancho.Name = "toolGancho"
@@ -225,7 +225,7 @@ Partial Class frmPrincipal
         '
         'gropcoes
         '
-        Me.gropcoes.Location = New System.Drawing.Point(2, 273)
+        Me.gropcoes.Location = New System.Drawing.Point(2, 313)
         Me.gropcoes.Size = New System.Drawing.Size(400, 50)
         Me.gropcoes.Name = "gropcoes"
         Me.gropcoes.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblPerdas, Me.lblAgenda, Me.btnInformacao, Me.btnajuda, Me.btnabandonadas, Me.btnagenda, Me.btnkanban, Me.btnchat})
@@ -262,7 +262,7 @@ Partial Class frmPrincipal
         '
         'grferramenta
         '
-        Me.grferramenta.Location = New System.Drawing.Point(2, 323)
+        Me.grferramenta.Location = New System.Drawing.Point(2, 363)
         Me.grferramenta.Size = New System.Drawing.Size(400, 50)
         Me.grferramenta.Name = "grferramenta"
         Me.grferramenta.Controls.AddRange(New System.Windows.Forms.Control() {Me.btnsinalizacao, Me.btnsenha, Me.btnconfiguracao, Me.btnsair})
@@ -286,7 +286,7 @@ Partial Class frmPrincipal
         '
         'grmsg
         '
-        Me.grmsg.Location = New System.Drawing.Point(2, 373)
+        Me.grmsg.Location = New System.Drawing.Point(2, 413)
         Me.grmsg.Size = New System.Drawing.Size(400, 40)
         Me.grmsg.Name = "grmsg"
         Me.grmsg.Controls.AddRange(New System.Windows.Forms.Control() {Me.lbldata, Me.lblgrupo, Me.lblversao1, Me.lblRetorno})
@@ -322,7 +322,7 @@ Partial Class frmPrincipal
         '
         'frmPrincipal
         '
-        Me.ClientSize = New System.Drawing.Size(404, 415)
+        Me.ClientSize = New System.Drawing.Size(404, 455)
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.grestadoramal, Me.grtelefone, Me.grteclado, Me.gropcoes, Me.grferramenta, Me.grmsg, Me.txtTelefone})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.KeyPreview = True

@@ -13,6 +13,26 @@ Public Class SessionTests
         Assert.Equal("Draravo", NaTela(Function() varCliente.Modelo))
         ' the texts follow the machine's region (pt_BR here)
         Assert.Equal("RAMAL LIVRE", AGENTE_MSG_RAMAL_LIVRE)
+        ' every item of both toolbars lies whole inside the window, and no other control covers it
+        Dim cobertos As String() = NaTela(Function()
+                                              Dim f As Global.DalbeLio.frmPrincipal = Formularios.frmPrincipal
+                                              Dim janela As Drawing.Rectangle = f.RectangleToScreen(f.ClientRectangle)
+                                              Dim controles As New List(Of Control)
+                                              Dim pendentes As New Stack(Of Control)({f})
+                                              While pendentes.Count > 0
+                                                  For Each c As Control In pendentes.Pop().Controls
+                                                      If c.Visible Then controles.Add(c) : pendentes.Push(c)
+                                                  Next
+                                              End While
+                                              Return (From barra In {f.ToolStrip1, f.ToolStrip2}
+                                                      From item In barra.Items.Cast(Of ToolStripItem)()
+                                                      Where item.Available
+                                                      Let r = barra.RectangleToScreen(item.Bounds)
+                                                      Where item.Placement <> ToolStripItemPlacement.Main OrElse Not janela.Contains(r) OrElse
+                                                            controles.Any(Function(c) c IsNot barra AndAlso Not c.Contains(barra) AndAlso c.Parent.RectangleToScreen(c.Bounds).IntersectsWith(r))
+                                                      Select item.Name).ToArray()
+                                          End Function)
+        Assert.Empty(cobertos)
     End Sub
 End Class
 
