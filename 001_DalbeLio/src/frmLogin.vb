@@ -105,7 +105,7 @@ Public Class frmLogin
                             Me.Visible = False
                             MsgBox(LOGIN_MSG_primeirologin, 48)
                             frmAlteraSenha.Tag = "Cadastrar"
-                            frmAlteraSenha.ShowDialog()
+                            MostraDialogo(frmAlteraSenha)
 
                         Case 7
                             Me.Cursor = Cursors.Default
@@ -334,7 +334,7 @@ Public Class frmLogin
 
     Private Sub btn_parametros_Click(sender As Object, e As EventArgs) Handles btn_parametros.Click
         Me.Visible = False
-        frmParametros.ShowDialog()
+        MostraDialogo(frmParametros)
         Me.Visible = True
     End Sub
 

@@ -794,7 +794,7 @@ Public Class frmParametros
         ' The settings window is hidden while frmSplash runs modally, and is shown again after it
         ' closes.
         Me.Hide()
-        frmSplash.ShowDialog()
+        MostraDialogo(frmSplash)
         Me.Show()
     End Sub
 

@@ -94,7 +94,7 @@ Partial Class frmPrincipal
                 Dim Cliente As New Net.Sockets.TcpClient
                 If Parametros.IPPhoenixServer = "ServerLanmeZo" Then
                     frmParametros.Tela = "principal"
-                    frmParametros.ShowDialog()
+                    MostraDialogo(frmParametros)
                 Else
                     Cliente.Connect(Parametros.IPPhoenixServer, Parametros.PortaPhoenixServer)
                     StatusConexao = True
@@ -108,7 +108,7 @@ Partial Class frmPrincipal
                         If MsgBox(ex.Message & vbCr & "Tentar novamente?", MsgBoxStyle.YesNo) = vbYes Then
                             If Not StatusConexao Then
                                 frmParametros.Tela = "principal"
-                                frmParametros.ShowDialog()
+                                MostraDialogo(frmParametros)
                             Else
                                 MsgBox(AGENTE_MSG_CLIENTE_DESCONECTADO, MsgBoxStyle.Critical)
                                 Me.Close()
@@ -186,7 +186,7 @@ Partial Class frmPrincipal
 
         If Not varCliente.Autenticado Then
             Me.Hide()
-            frmLogin.ShowDialog()
+            MostraDialogo(frmLogin)
         End If
 
     End Sub

@@ -182,7 +182,7 @@ ErroSocket:
                         ' opens the login window itself: a second ShowDialog of it is refused on
                         ' .NET and re-entered, while the first is being built, on Mono.
                         If Not varCliente.Autenticado Then Exit Select
-                        frmLogin.ShowDialog()
+                        MostraDialogo(frmLogin)
                         ' An agent who does not authenticate after the forced change loses the
                         ' main form.
                         If varCliente.Autenticado <> True Then

@@ -461,7 +461,7 @@ Partial Public Class frmPrincipal
                     txtAssinante.Text = ""
                 Else
                     EnviaPacotePausaEventual(True, True, colPacote)
-                    frmMotivoPausa.ShowDialog()
+                    MostraDialogo(frmMotivoPausa)
                     lblEstadoAgente.Text = varCliente.DescricaoPausaProdutiva
                 End If
             End If
@@ -497,7 +497,7 @@ Partial Public Class frmPrincipal
             txtAssinante.Focus()
         End If
         frmAlteraSenha.Tag = "Alterar"
-        frmAlteraSenha.ShowDialog()
+        MostraDialogo(frmAlteraSenha)
     End Sub
 
 #Disable Warning IDE1006 ' Naming Styles
@@ -508,7 +508,7 @@ Partial Public Class frmPrincipal
         End If
         frmParametros.Tela = "principal"
         lblPerdas.Visible = False
-        frmParametros.ShowDialog()
+        MostraDialogo(frmParametros)
 
         ' A new clsParametros replaces the old one after the dialog closes, and the settings below
         ' are applied from it.

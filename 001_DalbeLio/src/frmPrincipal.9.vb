@@ -95,7 +95,7 @@ Partial Public Class frmPrincipal
             varCliente.Externa = 0
             EnviaPacoteGanchoRamal(1)
         Else
-            frmSelecionarRamal.ShowDialog()
+            MostraDialogo(frmSelecionarRamal)
         End If
 
     End Sub
@@ -354,7 +354,7 @@ FazerDeNovo:
                 ' The clock timer is paused while the modal reason dialog is open. The Catch turns
                 ' it back on so an error cannot leave it stopped.
                 TimerRelogio.Enabled = False
-                frmMotivoGravacao.ShowDialog()
+                MostraDialogo(frmMotivoGravacao)
                 TimerRelogio.Enabled = True
             Else
                 ' Only a recording started from this button, marked by the Tag, can be ended here.

@@ -794,4 +794,17 @@ Module modPrincipal
 
     End Sub
 
+    ''' <summary>
+    ''' Shows a dialog with ShowDialog, then enables again the windows that were enabled before it,
+    ''' as .NET's ShowDialog does. Mono enables them only when the dialog closes, not when it
+    ''' disposes itself (Me.Dispose()).
+    ''' </summary>
+    Public Sub MostraDialogo(ByVal dialogo As Form)
+        Dim habilitadas As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Enabled).ToList()
+        dialogo.ShowDialog()
+        For Each f As Form In habilitadas
+            If Not f.IsDisposed Then f.Enabled = True
+        Next
+    End Sub
+
 End Module

@@ -193,6 +193,15 @@ Public Class DesktopJobTests
     End Sub
 
     <Fact>
+    Public Sub DialogClosedByItsOwnButtonGivesTheMainWindowBack()
+        SemEsperar(Sub() Principal().btnconfiguracao.PerformClick())
+        Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmParametros.Visible)))
+        ' Cancelar disposes the window from its own handler
+        NaTela(Sub() Formularios.frmParametros.btncancela.PerformClick())
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().Enabled AndAlso Principal().btnchat.CanSelect)))
+    End Sub
+
+    <Fact>
     Public Sub SettingsScreenShowsAndSavesTheIni()
         SemEsperar(Sub() Clica("btnconfiguracao_Click", Principal().btnconfiguracao))
         Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmParametros.Visible)))
