@@ -33,7 +33,7 @@ Public Class TelephonyTests
     End Function
 
     <Fact>
-    Public Sub AgentAnswersAndHangsUpFromTheDesktop()
+    Public Sub AgentAnswersHangsUpFromTheDesktopAndGetsTheNextQueuedCall()
         Using maria As Agente = Livre("maria", "201")
             Assert.Equal("ok", Central("liga " & FORA & " 201"))
             Assert.StartsWith("0;2;66;" & FORA & ";201;", maria.Estado(66))
@@ -41,6 +41,25 @@ Public Class TelephonyTests
             Assert.NotNull(maria.Estado(129))
             Assert.Equal("1;", SemNsu(maria.Pede(9, "0", Desligar, "0", "")))
             Assert.NotNull(maria.Estado(16))
+            ' off-hook with dial tone, she dials nothing: the failed connection sets her free
+            Assert.NotNull(maria.Estado(0, 10))
+            Central("fila " & FORA & " 4000")
+            Assert.NotNull(maria.Estado(66, 10))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OutsideDialTakesTheLineThenDialsTheNumber()
+        Using maria As Agente = Livre("maria", "201")
+            ' as the desktop dials with the model Draravo: the line's access code, then the digits
+            maria.Pede(9, "0", Atender, "1", "0")
+            Assert.NotNull(maria.Estado(16))
+            maria.Pede(9, "0", Digitos, "1", "99887766")
+            Assert.NotNull(maria.Estado(33))
+            Assert.Equal("ok", Central("atende 99887766"))
+            Assert.NotNull(maria.Estado(130))
+            Central("desliga 99887766")
+            Assert.NotNull(maria.Estado(0))
         End Using
     End Sub
 

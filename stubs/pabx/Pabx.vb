@@ -7,7 +7,10 @@
 '   result, or with the error the server knows where the request can't be carried out.
 ' - The calls: it carries the calls the requests ask for (MakeCall, AnswerCall, ClearConnection,
 '   ParkCall and retrieve, ConsultationCall, ConferenceCall, DivertCall, SendDTMFTones) and raises
-'   the events (invoke 21) on every monitored device involved.
+'   the events (invoke 21) on every monitored device involved. An extension that hangs up
+'   through the link, goes off-hook (MakeCall with no number) or dials the line's access code
+'   (one or two digits: a trunk is seized, the number follows as DTMF) hears dial tone; if it
+'   dials nothing within 3 seconds it hears a failed connection and the call is gone.
 ' - The outside world, on standard input or on the control port, one command a line:
 '     liga <number> <extension>     an outside call on the trunk rings an extension
 '     fila <number> <device>        an outside call on the trunk is queued to a routing device
@@ -39,6 +42,8 @@ Module Central
         Public Tronco As String = ""
         Public Entrante As Boolean
         Public Estacionador As String = ""
+        ' counts the times the caller was given dial tone on this call (see TomDeDiscar)
+        Public Tom As Integer
         Public Partes As New List(Of Parte)
         Public Function Parte(ByVal nome As String) As Parte
             Return Partes.FirstOrDefault(Function(p) p.Nome = nome)
@@ -237,6 +242,13 @@ Module Central
                 Else
                     Resultado(id, operacao)
                     Desliga(conexoes(0).Value, conexoes(0).Key)
+                    ' an extension that hangs up through the link stays off-hook, with dial tone
+                    Dim ramal As String = conexoes(0).Value
+                    If EhRamal(ramal) AndAlso Not Chamadas.Any(Function(x) x.Parte(ramal) IsNot Nothing) Then
+                        Dim c As Chamada = Nova(ramal, "")
+                        c.Partes.Add(New Parte With {.Nome = ramal, .Estado = 1})
+                        TomDeDiscar(c)
+                    End If
                 End If
             Case 6 ' ConferenceCall(held, active)
                 If conexoes.Count < 2 OrElse PorId(conexoes(0).Key) Is Nothing OrElse PorId(conexoes(1).Key) Is Nothing Then
@@ -298,25 +310,59 @@ Module Central
     End Function
 
     Private Sub Discar(ByVal origem As String, ByVal destino As String)
-        Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) x.Partes.Count = 1 AndAlso x.Chamador = origem AndAlso x.Partes(0).Estado = 1)
+        Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) x.Chamador = origem AndAlso x.Parte(origem) IsNot Nothing AndAlso x.Parte(origem).Estado = 1)
         If c Is Nothing Then
             c = Nova(origem, destino)
             c.Partes.Add(New Parte With {.Nome = origem, .Estado = 1})
             Evento(origem, &HAC, Con(c.Id, origem), Estado(1), Causa(22))          ' serviceInitiated
         End If
-        If destino = "" Then Exit Sub
+        If destino = "" Then
+            TomDeDiscar(c)      ' off-hook: the exchange's dial tone, no trunk
+            Exit Sub
+        End If
+        If Achar(destino) Is Nothing AndAlso destino.Length <= 2 Then
+            ' a line access code (one or two digits) seizes the trunk: the extension hears the
+            ' line's dial tone, off-hook with its connection cleared as after a call, and the
+            ' number follows as DTMF
+            Linha(c)
+            Evento(origem, &HA2, Con(c.Id, origem), Disp(&H63, origem), Estado(0), Causa(48)) ' connectionCleared
+            TomDeDiscar(c)
+            Exit Sub
+        End If
         c.Chamado = destino
         c.Parte(origem).Estado = 3
         Evento(origem, &HA9, Con(c.Id, origem), Disp(&H61, origem), Disp(&H62, destino), Disp(&H63, origem), Estado(3), Causa(22)) ' originated
         If Achar(destino) IsNot Nothing Then
             Toca(c, destino)
         Else
-            c.Tronco = Tronco()
-            c.Partes.Add(New Parte With {.Nome = c.Tronco, .Estado = 3})
+            Linha(c)
             Evento(origem, &HA8, Con(c.Id, origem), Disp(&H63, c.Tronco), Disp(&H62, destino), Estado(3), Causa(22)) ' networkReached
-            ' a line access code (one or two digits) only seizes the trunk; the number follows as DTMF
-            If destino.Length > 2 Then ChamaFora(c, destino)
+            ChamaFora(c, destino)
         End If
+    End Sub
+
+    Private Function EhRamal(ByVal nome As String) As Boolean
+        Dim d As Dispositivo = Achar(nome)
+        Return d IsNot Nothing AndAlso (d.Tipo = 0 Or d.Tipo = 7 Or d.Tipo = 11)
+    End Function
+
+    ''' <summary>The caller of the call is off-hook with dial tone (the exchange's, or the line's
+    ''' once a trunk is seized): if nothing is dialled within a few seconds it hears a failed
+    ''' connection (fail), as an extension left on the line when the other party hangs up, and the
+    ''' call is gone.</summary>
+    Private Sub TomDeDiscar(ByVal c As Chamada)
+        c.Tom += 1
+        Dim tom As Integer = c.Tom
+        Fundo(Sub()
+                  Threading.Thread.Sleep(3000)
+                  SyncLock Trava
+                      If Not Chamadas.Contains(c) OrElse c.Tom <> tom OrElse c.Parte(c.Chamador).Estado <> 1 Then Exit Sub
+                      Chamadas.Remove(c)
+                      For Each p As Parte In c.Partes
+                          Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(If(p.Nome = c.Chamador, 6, 0)), Causa(48)) ' connectionCleared
+                      Next
+                  End SyncLock
+              End Sub)
     End Sub
 
     ''' <summary>An extension or routing device starts ringing with the call.</summary>
@@ -329,14 +375,18 @@ Module Central
 
     ''' <summary>An outside number starts ringing through the seized trunk.</summary>
     Private Sub ChamaFora(ByVal c As Chamada, ByVal numero As String)
-        If c.Tronco = "" Then
-            c.Tronco = Tronco()
-            c.Partes.Add(New Parte With {.Nome = c.Tronco, .Estado = 3})
-        End If
+        Linha(c)
         c.Chamado = numero
         c.Partes.Add(New Parte With {.Nome = numero, .Estado = 2})
         Evento(c.Tronco, &HA3, Con(c.Id, c.Tronco), Disp(&H63, numero), Disp(&H61, c.Chamador), Disp(&H62, numero), Estado(3), Causa(22))
         Evento(c.Chamador, &HA3, Con(c.Id, c.Chamador), Disp(&H63, numero), Disp(&H61, c.Chamador), Disp(&H62, numero), Estado(3), Causa(22))
+    End Sub
+
+    ''' <summary>The call seizes a trunk, if it has none yet.</summary>
+    Private Sub Linha(ByVal c As Chamada)
+        If c.Tronco <> "" Then Exit Sub
+        c.Tronco = Tronco()
+        c.Partes.Add(New Parte With {.Nome = c.Tronco, .Estado = 3})
     End Sub
 
     ''' <summary>A call from an outside number, come in on a trunk.</summary>
@@ -413,8 +463,8 @@ Module Central
 
     Private Sub Desvia(ByVal origem As String, ByVal c As Chamada, ByVal destino As String)
         Dim parte As Parte = c.Parte(origem)
-        If parte IsNot Nothing AndAlso parte.Estado = 3 AndAlso c.Tronco <> "" AndAlso c.Partes.Count = 2 Then
-            ChamaFora(c, destino)     ' a seized trunk dials the number
+        If parte IsNot Nothing AndAlso parte.Estado = 1 AndAlso c.Tronco <> "" Then
+            Discar(origem, destino)     ' a seized trunk dials the number
             Exit Sub
         End If
         If parte IsNot Nothing Then c.Partes.Remove(parte)
@@ -444,8 +494,8 @@ Module Central
         End If
         Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) (id < 0 OrElse x.Id = id) AndAlso x.Parte(quem) IsNot Nothing)
         If c Is Nothing Then Exit Sub
-        If c.Tronco <> "" AndAlso c.Partes.Count = 2 AndAlso Not c.Entrante Then
-            ChamaFora(c, digitos.TrimStart("."c))
+        If c.Tronco <> "" AndAlso c.Parte(quem).Estado = 1 Then
+            Discar(quem, digitos.TrimStart("."c))     ' the number, on the line's dial tone
         ElseIf digitos.StartsWith(".") AndAlso Achar(digitos.Substring(1)) IsNot Nothing Then
             Desvia(quem, c, digitos.Substring(1))
         End If
