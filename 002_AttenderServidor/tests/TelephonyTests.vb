@@ -79,6 +79,7 @@ Public Class TelephonyTests
         Using maria As Agente = Livre("maria", "201"), joao As Agente = Livre("joao", "203")
             Assert.Equal("1;", SemNsu(joao.Pede(9, "0", Atender, "0", "")))
             Assert.NotNull(joao.Estado(17))
+            Assert.DoesNotContain("10=", Central("chamadas"))     ' off-hook takes no trunk
             Assert.Equal("1;", SemNsu(joao.Pede(9, "0", Digitos, "0", "123")))
             joao.Pede(9, "0", Desligar, "0", "")
 
