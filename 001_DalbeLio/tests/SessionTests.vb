@@ -145,8 +145,12 @@ Public Class DesktopJobTests
             Servidor.Responde(Servidor.Espera("16;"), "15/12/2026;10:20:30;")
             Dim resposta(99) As Byte
             integracao.ReceiveTimeout = 5000
-            Dim lidos As Integer = integracao.GetStream().Read(resposta, 0, resposta.Length)
-            Assert.Equal(Chr(2) & "9999;15/12/2026;10:20:30" & Chr(3), Text.Encoding.Default.GetString(resposta, 0, lidos))
+            ' a notice of a state an earlier test left on its way (e.g. 5, free) may come first
+            Dim lido As String = ""
+            Do Until lido.Contains("9999;") AndAlso lido.EndsWith(Chr(3))
+                lido &= Text.Encoding.Default.GetString(resposta, 0, integracao.GetStream().Read(resposta, 0, resposta.Length))
+            Loop
+            Assert.Contains(Chr(2) & "9999;15/12/2026;10:20:30" & Chr(3), lido)
         End Using
     End Sub
 
