@@ -131,8 +131,7 @@ Public Class DesktopJobTests
     <Fact>
     Public Sub IntegrationPortAnswersTheCall()
         Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
-            Dim comando() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & "1;-1" & Chr(3))
-            integracao.GetStream().Write(comando, 0, comando.Length)
+            Escreve(integracao, "1;-1")
             Assert.Equal(Chr(254), Servidor.Espera("9;").Split(";"c)(3))
         End Using
     End Sub
@@ -140,8 +139,7 @@ Public Class DesktopJobTests
     <Fact>
     Public Sub IntegrationPortAsksTheServersTime()
         Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
-            Dim comando() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & "9999;-1" & Chr(3))
-            integracao.GetStream().Write(comando, 0, comando.Length)
+            Escreve(integracao, "9999;-1")
             Servidor.Responde(Servidor.Espera("16;"), "15/12/2026;10:20:30;")
             Dim resposta(99) As Byte
             integracao.ReceiveTimeout = 5000
@@ -223,8 +221,7 @@ Public Class DesktopJobTests
     Public Sub IntegrationTransferAsksPermissionThenTransfers()
         Servidor.Esquece()
         Using integracao As New Net.Sockets.TcpClient("127.0.0.1", 15600)
-            Dim comando() As Byte = Text.Encoding.Default.GetBytes(Chr(2) & "7;202;-1" & Chr(3))
-            integracao.GetStream().Write(comando, 0, comando.Length)
+            Escreve(integracao, "7;202;-1")
             Dim pedido As String = Servidor.Espera("20;")
             Assert.EndsWith(";202;", pedido)
             Servidor.Responde(pedido, "1;")

@@ -429,8 +429,7 @@ Module Central
         ' talking are cleared (null); an extension left talking on the line hears the tone of a
         ' failed connection (fail).
         For Each p As Parte In c.Partes
-            Dim d As Dispositivo = Achar(p.Nome)
-            If p.Nome = quem OrElse p.Estado <> 3 OrElse d Is Nothing OrElse Not (d.Tipo = 0 Or d.Tipo = 7 Or d.Tipo = 11) Then
+            If p.Nome = quem OrElse p.Estado <> 3 OrElse Not EhRamal(p.Nome) Then
                 Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(0), Causa(48))
             Else
                 Evento(p.Nome, &HA2, Con(c.Id, quem), Disp(&H63, quem), Estado(6), Causa(48))
