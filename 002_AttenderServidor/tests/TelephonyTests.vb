@@ -75,6 +75,18 @@ Public Class TelephonyTests
     End Sub
 
     <Fact>
+    Public Sub CallAbandonedWhileRingingLeavesTheAgentFreeForTheNext()
+        Using maria As Agente = Livre("maria", "201")
+            Central("fila " & FORA & " 4000")
+            Assert.NotNull(maria.Estado(66))
+            Central("desliga " & FORA)
+            Assert.NotNull(maria.Estado(0))
+            Central("fila " & FORA & " 4000")
+            Assert.NotNull(maria.Estado(66, 10))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OffHookDtmfAndPickUpOfAnotherExtensionsCall()
         Using maria As Agente = Livre("maria", "201"), joao As Agente = Livre("joao", "203")
             Assert.Equal("1;", SemNsu(joao.Pede(9, "0", Atender, "0", "")))

@@ -426,10 +426,10 @@ Module Central
         Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) (id < 0 OrElse x.Id = id) AndAlso x.Parte(quem) IsNot Nothing AndAlso x.Parte(quem).Estado <> 4 AndAlso x.Estacionador <> quem)
         If c Is Nothing Or soConfere Then Return c IsNot Nothing
         ' connectionCleared: the party that hangs up, trunks, routing devices and parties not yet
-        ' talking are cleared (null); an extension left talking on the line hears the tone of a
-        ' failed connection (fail).
+        ' ringing or talking are cleared (null); an extension left talking on the line, or left
+        ' ringing by an abandoned call, hears the tone of a failed connection (fail).
         For Each p As Parte In c.Partes
-            If p.Nome = quem OrElse p.Estado <> 3 OrElse Not EhRamal(p.Nome) Then
+            If p.Nome = quem OrElse (p.Estado <> 2 And p.Estado <> 3) OrElse Not EhRamal(p.Nome) Then
                 Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(0), Causa(48))
             Else
                 Evento(p.Nome, &HA2, Con(c.Id, quem), Disp(&H63, quem), Estado(6), Causa(48))
