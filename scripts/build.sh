@@ -25,8 +25,9 @@ for proj in 002_AttenderServidor/tests/AttenderServidor.Tests.vbproj $(ls 001_Da
 done
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472)
 lame="$root/stubs/lame/bin/Debug/net48/lame.exe"
+webkit="$root/stubs/mono-webkit/bin/Debug/net48/mono-webkit.dll"
 for dir in 001_DalbeLio/src/bin/Debug/net48 001_DalbeLio/tests/bin/Debug/net48; do
-    [ -d "$dir" ] && cp "$lame" "$dir/"
+    [ -d "$dir" ] && cp "$lame" "$webkit" "$dir/"
 done
 for dir in 002_AttenderServidor/src/bin/Debug/net48 002_AttenderServidor/tests/bin/Debug/net48 \
            001_DalbeLio/src/bin/Debug/net48 001_DalbeLio/tests/bin/Debug/net48; do

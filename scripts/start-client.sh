@@ -14,4 +14,6 @@ export MONO_IOMAP=all
 export LANG=pt_BR.UTF-8
 # Mono's moving collector repeats hash codes (see README); its WinForms text cache keys on them too
 export MONO_ENV_OPTIONS=--gc=boehm
+# Mono's WebBrowser takes its engine from mono-webkit.dll (stubs/mono-webkit)
+export MONO_BROWSER_ENGINE=webkit
 if [ -n "$DISPLAY" ]; then exec mono DalbeLio.exe "$@"; else exec xvfb-run -a -s "-screen 0 1024x768x24" mono DalbeLio.exe "$@"; fi

@@ -9,6 +9,8 @@ export MONO_IOMAP=all
 # Mono's moving collector reuses an object's hash code for a new object once the first has moved;
 # the server keys its agent sockets by hash code, so it runs on the non-moving collector.
 export MONO_ENV_OPTIONS=--gc=boehm
+# Mono's WebBrowser takes its engine from mono-webkit.dll (stubs/mono-webkit)
+export MONO_BROWSER_ENGINE=webkit
 passed=0; failed=0; status=0
 for dir in 002_AttenderServidor/tests 001_DalbeLio/tests; do
     bin="$root/$dir/bin/Debug/net48"

@@ -40,8 +40,8 @@ End Class
 Public Class DesktopJobTests
     Public Sub New()
         ClienteDeTeste.Entra()
-        ' the web module is off unless a test turns it on: no page loads here, and the timers'
-        ' background queries would wait for one
+        ' the web module is off unless a test turns it on: the timers' background queries would
+        ' ask it
         NaTela(Sub()
                    Dim parametros As New clsParametros
                    parametros.ModuloWEB = ""
@@ -298,6 +298,46 @@ Public Class DesktopJobTests
                        parametros.AtivarLOG = 0
                    End Sub)
             Servidor.Envia("0;2;0;;;;;;0;0;")
+        End Try
+    End Sub
+
+    ''' <summary>C15: the web module's query reads the reply of a page served on loopback, through the browser engine.</summary>
+    <Fact>
+    Public Sub WebQueryReadsThePagesReply()
+        Dim paginas As New Net.HttpListener
+        paginas.Prefixes.Add("http://127.0.0.1:15580/")
+        paginas.Start()
+        Dim servidorWeb As New Threading.Thread(Sub()
+                                                   Try
+                                                       Do
+                                                           Dim contexto As Net.HttpListenerContext = paginas.GetContext()
+                                                           Dim corpo() As Byte = Text.Encoding.UTF8.GetBytes("<html><head><title>Call Center LanmeZo</title></head><body><pre>0;0;0;2;0;0</pre></body></html>")
+                                                           contexto.Response.OutputStream.Write(corpo, 0, corpo.Length)
+                                                           contexto.Response.Close()
+                                                       Loop
+                                                   Catch ex As Exception
+                                                   End Try
+                                               End Sub)
+        servidorWeb.IsBackground = True
+        servidorWeb.Start()
+        Try
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.ModuloWEB = "http://127.0.0.1:15580/"
+                       Principal().WEB_OK = False
+                   End Sub)
+            Dim resposta As Object = Nothing
+            SemEsperar(Sub() resposta = Principal().WEB_GetValue("att_phoenix.php?cmd=agente", "agente"))
+            Assert.True(Aguarda(Function() resposta IsNot Nothing, 10))
+            Assert.Equal("0;0;0;2;0;0", resposta)
+            ' the page's title tells the desktop that the web module answered
+            Assert.True(NaTela(Function() Principal().WEB_OK))
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.ModuloWEB = ""
+                   End Sub)
+            paginas.Stop()
         End Try
     End Sub
 
