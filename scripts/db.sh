@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # The database the server uses: a MariaDB server of the project's own (loopback port 13306,
-# data in .build/mariadb) holding 002_AttenderServidor/sql/, and the SQL Server stand-in
+# data in .build/mariadb) holding 002_AttenderServidor/sql/ and the web module stand-in's tables
+# (stubs/webmodulo/tabelas.sql), and the SQL Server stand-in
 # (stubs/sqlserver, loopback port 14330) that the server's ODBC connection goes through.
 #   db.sh start   starts both (loads the schema and sample data the first time)
 #   db.sh reset   drops the database and loads it again from the sql/ files
@@ -17,7 +18,7 @@ load() {
             CREATE OR REPLACE USER 'attender'@'127.0.0.1' IDENTIFIED BY 'ctiadmin';
             CREATE OR REPLACE USER 'attender'@'localhost' IDENTIFIED BY 'ctiadmin';
             GRANT ALL ON attender.* TO 'attender'@'127.0.0.1'; GRANT ALL ON attender.* TO 'attender'@'localhost';"
-    for f in "$root"/002_AttenderServidor/sql/*.sql; do sql attender < "$f"; done
+    for f in "$root"/002_AttenderServidor/sql/*.sql "$root"/stubs/webmodulo/tabelas.sql; do sql attender < "$f"; done
 }
 
 start() {

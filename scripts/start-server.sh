@@ -1,16 +1,24 @@
 #!/usr/bin/env bash
 # Starts the server (002_AttenderServidor) as a service with mono-service, after what it needs:
 # the database and the SQL Server stand-in (scripts/db.sh) and the exchange stand-in
-# (stubs/pabx, link port 7001, control port 7002). AttenderServidor.ini beside the executable is
-# written on the first start: loopback addresses, the ports in use, the database settings.
+# (stubs/pabx, link port 7001, control port 7002), and the web module stand-in the desktops ask
+# (stubs/webmodulo, http://127.0.0.1/, its log in .build/run/webmodulo.log). AttenderServidor.ini
+# beside the executable is written on the first start: loopback addresses, the ports in use, the
+# database settings.
 # scripts/stop-server.sh stops it.
 set -e
 root=$(cd "$(dirname "$0")/.." && pwd)
 bin="$root/002_AttenderServidor/src/bin/Debug/net48"
 run="$root/.build/run"
 mkdir -p "$run"
-[ -f "$bin/AttenderServidor.exe" ] && [ -f "$root/stubs/pabx/bin/Debug/net48/Pabx.exe" ] || bash "$root/scripts/build.sh"
+web="$root/stubs/webmodulo/bin/Debug/net48/ModuloWeb.exe"
+[ -f "$bin/AttenderServidor.exe" ] && [ -f "$root/stubs/pabx/bin/Debug/net48/Pabx.exe" ] && [ -f "$web" ] || bash "$root/scripts/build.sh"
 bash "$root/scripts/db.sh" start
+if ! (exec 3<>/dev/tcp/127.0.0.1/80) 2> /dev/null; then
+    nohup mono "$web" 80 "Driver={MariaDB Unicode};Server=127.0.0.1;Port=13306;Database=attender;Uid=attender;Pwd=ctiadmin" \
+        < /dev/null > "$run/webmodulo.log" 2>&1 &
+    echo $! > "$run/webmodulo.pid"
+fi
 if ! (exec 3<>/dev/tcp/127.0.0.1/7001) 2> /dev/null; then
     nohup mono "$root/stubs/pabx/bin/Debug/net48/Pabx.exe" 7001 7002 < /dev/null > "$run/pabx.log" 2>&1 &
     echo $! > "$run/pabx.pid"

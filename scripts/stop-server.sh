@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Stops the server started by scripts/start-server.sh (the service's OnStop ends its loop and logs
-# it), then the exchange stand-in. The database keeps running (scripts/db.sh stop).
+# it), then the exchange and web module stand-ins. The database keeps running (scripts/db.sh stop).
 root=$(cd "$(dirname "$0")/.." && pwd)
 run="$root/.build/run"
 if [ -f "$run/server.lock" ]; then
@@ -9,6 +9,8 @@ if [ -f "$run/server.lock" ]; then
     for _ in $(seq 1 40); do kill -0 "$pid" 2> /dev/null || break; sleep 0.25; done
     rm -f "$run/server.lock"
 fi
-[ -f "$run/pabx.pid" ] && kill "$(cat "$run/pabx.pid")" 2> /dev/null
-rm -f "$run/pabx.pid"
+for stand_in in pabx webmodulo; do
+    [ -f "$run/$stand_in.pid" ] && kill "$(cat "$run/$stand_in.pid")" 2> /dev/null
+    rm -f "$run/$stand_in.pid"
+done
 exit 0

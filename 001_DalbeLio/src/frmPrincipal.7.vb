@@ -220,8 +220,9 @@ Partial Public Class frmPrincipal
                 If varCliente.DescMotivoGravacao <> "Gravação Automática" And IsDate(varCliente.HoraInicioGravacao) Then
                     If DateDiff("s", varCliente.HoraInicioGravacao, Now) > intGravacao Then
                         ' The stored start time stops the finish and alert from repeating on later
-                        ' ticks for the same recording.
-                        If strAlertaGravacao <> "" AndAlso CDate(strAlertaGravacao) <> varCliente.HoraInicioGravacao Then
+                        ' ticks for the same recording; it is compared as text, as the reason's text
+                        ' that frmMotivoGravacao keeps there is no date.
+                        If strAlertaGravacao <> "" AndAlso strAlertaGravacao <> CStr(varCliente.HoraInicioGravacao) Then
                             ' Se o supervisosr ativou mais de uma vez a gravação, existem várias chamadas desse mesmo trecho de código. Este artificio serve para controla-las
                             strAlertaGravacao = varCliente.HoraInicioGravacao
                             FinalizarGravacaoProcesso(True)

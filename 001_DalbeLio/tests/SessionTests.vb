@@ -341,6 +341,77 @@ Public Class DesktopJobTests
         End Try
     End Sub
 
+    ''' <summary>A private field of the main window (the web module's settings as the clock keeps them).</summary>
+    Private Shared Function Campo(ByVal nome As String) As Reflection.FieldInfo
+        Return Principal().GetType().GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+    End Function
+
+    ''' <summary>
+    ''' C9/C15: the clock asks the web module for the agent's settings; its recording limit enables
+    ''' Gravar on a call, and a manual recording left running past it is stopped.
+    ''' </summary>
+    <Fact>
+    Public Sub RecordingLimitFromTheWebModuleEnablesGravarAndStopsTheRecording()
+        Banco("UPDATE web_agente SET TempoGravacao=2 WHERE CodGrupo=1 AND CodAgente=1")
+        Dim limites() As String = {"intGravacao", "intTempoMaximoReceptivo"}
+        Dim antes() As Object = NaTela(Function() limites.Select(Function(n) Campo(n).GetValue(Principal())).ToArray())
+        LigaModuloWeb()
+        Try
+            ' asked now rather than within the minute
+            NaTela(Sub() Campo("TempoGravacao").SetValue(Principal(), ""))
+            ' maria's two agenda entries come with the settings
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().lblAgenda.Visible And Principal().lblAgenda.Text = "2"), 10))
+            Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;91;")
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().Toolregistrar_ligacao.Enabled)))
+            Servidor.Esquece()
+            SemEsperar(Sub() Clica("Toolregistrar_ligacao_Click", Principal().Toolregistrar_ligacao))
+            Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmMotivoGravacao.Visible AndAlso Formularios.frmMotivoGravacao.lsvMotivos.Items.Count = 2)))
+            NaTela(Sub()
+                       Formularios.frmMotivoGravacao.lsvMotivos.Items(0).Selected = True
+                       Formularios.frmMotivoGravacao.GetType().GetMethod("btngravar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Formularios.frmMotivoGravacao, New Object() {Nothing, EventArgs.Empty})
+                   End Sub)
+            Assert.NotNull(Mensagem("tempo máximo permitido para gravação", 10))
+            Dim registro As String = Servidor.Espera("18;", 5)
+            Assert.Equal("1", registro.Split(";"c)(2))
+            Servidor.Responde(registro, "98;")
+            Assert.False(NaTela(Function() Principal().Toolregistrar_ligacao.Enabled))
+        Finally
+            NaTela(Sub()
+                       Dim parametros As New clsParametros
+                       parametros.ModuloWEB = ""
+                       For i As Integer = 0 To limites.Length - 1
+                           Campo(limites(i)).SetValue(Principal(), antes(i))
+                       Next
+                   End Sub)
+            Servidor.Envia("0;2;0;;;;;;0;0;")
+        End Try
+    End Sub
+
+    ''' <summary>C15: the lost-calls button opens the web module's page and, closed again, shows the count of calls abandoned today.</summary>
+    <Fact>
+    Public Sub LostCallsCountComesFromTheWebModule()
+        Banco("INSERT INTO cti_chamada (HoraEntrada, NumServico, NumAssinante, Abandonada) VALUES (NOW(), ?, ?, 'S')", "4000", "1122223333")
+        Dim perdidas As String = Banco("SELECT COUNT(*) FROM cti_chamada WHERE Abandonada='S' AND HoraEntrada >= CURDATE()").ToString()
+        LigaModuloWeb()
+        Try
+            NaTela(Sub()
+                       Formularios.frmWebPerdas.Hide()
+                       Principal().WEB_OK = False
+                       Clica("btnabandonadas_Click", Principal().btnabandonadas)
+                   End Sub)
+            ' the page's title tells the desktop that the web module answered
+            Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmWebPerdas.Visible And Principal().WEB_OK), 10))
+            NaTela(Sub() Clica("btnabandonadas_Click", Principal().btnabandonadas))
+            Assert.True(Aguarda(Function() NaTela(Function() Principal().lblPerdas.Visible And Principal().lblPerdas.Text = perdidas), 10))
+        Finally
+            NaTela(Sub()
+                       Formularios.frmWebPerdas.Hide()
+                       Dim parametros As New clsParametros
+                       parametros.ModuloWEB = ""
+                   End Sub)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' C4: Sair ends the program (End), so the test runs itself again in a runner of its own, from a
     ''' copy of this folder (its own INI) on another port; what the desktop sent last is printed there
@@ -408,8 +479,8 @@ Public Class DesktopJobTests
     End Sub
 
     <Fact>
-    Public Sub PauseRequestGoesToTheSupervisionPage()
-        Dim log As String = LogDaWeb()
+    Public Sub PauseRequestIsStoredByTheWebModule()
+        LigaModuloWeb()
         NaTela(Sub()
                    Dim parametros As New clsParametros
                    parametros.SolicitarPausa = True
@@ -422,12 +493,13 @@ Public Class DesktopJobTests
                    End Sub)
             SemEsperar(Sub() Formularios.frmMotivoPausa.GetType().GetMethod("cmdDiscar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Formularios.frmMotivoPausa, New Object() {Nothing, EventArgs.Empty}))
             Assert.NotNull(Mensagem("Monitoramento CTI"))
-            Assert.Contains("&SP=1&CG=1&CA=1&AP=maria", IO.File.ReadAllText(log))
             Assert.EndsWith(";0", Servidor.Espera("4;"))
+            ' kept for supervision: the agent, her group and the reason chosen (1, Lanche)
+            Assert.True(Aguarda(Function() CInt(Banco("SELECT COUNT(*) FROM web_solicitacao_pausa WHERE CodGrupo=1 AND CodAgente=1 AND Apelido='maria' AND CodMotivo=1")) > 0, 10))
         Finally
             NaTela(Sub()
                        Dim parametros As New clsParametros
-                       parametros.AtivarLOG = 0
+                       parametros.ModuloWEB = ""
                        parametros.SolicitarPausa = False
                    End Sub)
         End Try
