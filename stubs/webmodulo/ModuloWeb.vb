@@ -44,7 +44,7 @@ Module ModuloWeb
 
     Private Sub Responde(ByVal contexto As HttpListenerContext)
         Dim q As Specialized.NameValueCollection = contexto.Request.QueryString
-        Dim caminho As String = contexto.Request.Url.AbsolutePath.ToLower()
+        Dim caminho As String = "/" & contexto.Request.Url.AbsolutePath.ToLower().TrimStart("/"c)
         Console.WriteLine(Now.ToString("dd/MM/yyyy HH:mm:ss") & " " & contexto.Request.RawUrl)
         Dim titulo As String = "Call Center LanmeZo"
         Dim corpo As String
