@@ -426,11 +426,13 @@ Module Central
         Dim c As Chamada = Chamadas.FirstOrDefault(Function(x) (id < 0 OrElse x.Id = id) AndAlso x.Parte(quem) IsNot Nothing AndAlso x.Parte(quem).Estado <> 4 AndAlso x.Estacionador <> quem)
         If c Is Nothing Or soConfere Then Return c IsNot Nothing
         ' connectionCleared: the party that hangs up, trunks, routing devices and parties not yet
-        ' ringing or talking are cleared (null); an extension left talking on the line, or left
-        ' ringing by an abandoned call, hears the tone of a failed connection (fail).
+        ' talking are cleared (null), but an extension left ringing by an abandoned call is told
+        ' that its own connection failed (fail), so the server clears it and sets it free; an
+        ' extension left talking on the line hears the tone of a failed connection (fail).
         For Each p As Parte In c.Partes
-            If p.Nome = quem OrElse (p.Estado <> 2 And p.Estado <> 3) OrElse Not EhRamal(p.Nome) Then
-                Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(0), Causa(48))
+            If p.Nome = quem OrElse p.Estado <> 3 OrElse Not EhRamal(p.Nome) Then
+                Dim tocando As Boolean = p.Nome <> quem AndAlso p.Estado = 2 AndAlso EhRamal(p.Nome)
+                Evento(p.Nome, &HA2, Con(c.Id, p.Nome), Disp(&H63, p.Nome), Estado(If(tocando, 6, 0)), Causa(48))
             Else
                 Evento(p.Nome, &HA2, Con(c.Id, quem), Disp(&H63, quem), Estado(6), Causa(48))
             End If
