@@ -7,17 +7,25 @@ Public Class DatabaseTests
         Banco.Prepara()
     End Sub
 
-    Private Function Login(ByVal apelido As String, ByVal senha As String, Optional ByVal grupo As String = "Vendas") As Integer
+    ''' <summary>
+    ''' Logs in with this many licences counted. A server started by another test zeroes them in
+    ''' its hard-lock pass (no dongle), so a refusal 10 is met by counting again.
+    ''' </summary>
+    Private Function Login(ByVal apelido As String, ByVal senha As String, Optional ByVal grupo As String = "Vendas", Optional ByVal licencas As Integer = 5) As Integer
         Dim codAgente As Long, codGrupo As Long, gravaAut As Boolean, matricula As String = ""
-        Return New clsData().ValidaLogin(apelido, senha, grupo, "201", "2", codAgente, codGrupo, gravaAut, matricula)
+        Dim resultado As Integer
+        For tentativa As Integer = 1 To 5
+            Banco.LicencaDeTeste(licencas)
+            resultado = New clsData().ValidaLogin(apelido, senha, grupo, "201", "2", codAgente, codGrupo, gravaAut, matricula)
+            If resultado <> 10 Then Exit For
+        Next
+        Return resultado
     End Function
 
     <Fact>
     Public Sub LoginIsRefusedWhileNoLicenceIsCountedAndEachCauseHasItsCode()
-        Banco.LicencaDeTeste(0)
-        Assert.Equal(10, Login("maria", "x"))
+        Assert.Equal(10, Login("maria", "x", licencas:=0))
 
-        Banco.LicencaDeTeste(5)
         Banco.Executa("UPDATE cti_agentes SET Senha=NULL, Ativo='A' WHERE Apelido='joao'")
         Assert.Equal(2, Login("ninguem", "x"))
         Assert.Equal(6, Login("joao", "x"))
