@@ -148,14 +148,18 @@ Public Class clsMixer
     Public Declare Function waveInGetDevCaps Lib "winmm.dll" Alias "waveInGetDevCapsA" (ByVal uDeviceID As Long, ByVal lpCaps As WAVEINCAPS, ByVal uSize As Long) As Long
     Private Declare Function mixerGetNumDevs Lib "winmm.dll" () As Long
     Private Declare Function mixerGetDevCaps Lib "winmm.dll" Alias "mixerGetDevCapsA" (ByVal uMxId As Long, ByVal pmxcaps As MIXERCAPS, ByVal cbmxcaps As Long) As Long
-    Private Declare Function mixerOpen Lib "winmm.dll" (ByVal phmx As Long, ByVal uMxId As Long, ByVal dwCallback As Long, ByVal dwInstance As Long, ByVal fdwOpen As Long) As Long
+    Private Declare Function mixerOpen Lib "winmm.dll" (ByRef phmx As Long, ByVal uMxId As Long, ByVal dwCallback As Long, ByVal dwInstance As Long, ByVal fdwOpen As Long) As Long
     Private Declare Function mixerClose Lib "winmm.dll" (ByVal hmx As Long) As Long
-    Private Declare Function mixerGetLineInfo Lib "winmm.dll" Alias "mixerGetLineInfoA" (ByVal hmxobj As Long, ByVal pmxl As MIXERLINE, ByVal fdwInfo As Long) As Long
+    Private Declare Function mixerGetLineInfo Lib "winmm.dll" Alias "mixerGetLineInfoA" (ByVal hmxobj As Long, ByRef pmxl As MIXERLINE, ByVal fdwInfo As Long) As Long
     Private Declare Function mixerGetLineControls Lib "winmm.dll" Alias "mixerGetLineControlsA" (ByVal hmxobj As Long, ByVal pmxlc As MIXERLINECONTROLS, ByVal fdwControls As Long) As Long
     Private Declare Function mixerGetControlDetails Lib "winmm.dll" Alias "mixerGetControlDetailsA" (ByVal hmxobj As Long, ByVal pmxcd As MIXERCONTROLDETAILS, ByVal fdwDetails As Long) As Long
     Private Declare Function mixerSetControlDetails Lib "winmm.dll" (ByVal hmxobj As Long, ByVal pmxcd As MIXERCONTROLDETAILS, ByVal fdwDetails As Long) As Long
-    Private Declare Sub CopyStructFromPtr Lib "kernel32" Alias "RtlMoveMemory" (ByVal struct As Object, ByVal ptr As Long, ByVal cb As Long)
-    Private Declare Sub CopyPtrFromStruct Lib "kernel32" Alias "RtlMoveMemory" (ByVal ptr As Long, ByVal struct As Object, ByVal cb As Long)
+    Private Declare Sub CopyStructFromPtr Lib "kernel32" Alias "RtlMoveMemory" (ByRef struct As MIXERCONTROL, ByVal ptr As Long, ByVal cb As Long)
+    Private Declare Sub CopyStructFromPtr Lib "kernel32" Alias "RtlMoveMemory" (ByRef struct As MIXERCONTROLDETAILS_UNSIGNED, ByVal ptr As Long, ByVal cb As Long)
+    Private Declare Sub CopyStructFromPtr Lib "kernel32" Alias "RtlMoveMemory" (ByRef struct As MIXERCONTROLDETAILS_BOOLEAN, ByVal ptr As Long, ByVal cb As Long)
+    Private Declare Sub CopyStructFromPtr Lib "kernel32" Alias "RtlMoveMemory" (ByRef struct As MIXERCONTROLDETAILS_LISTTEXT, ByVal ptr As Long, ByVal cb As Long)
+    Private Declare Sub CopyPtrFromStruct Lib "kernel32" Alias "RtlMoveMemory" (ByVal ptr As Long, ByRef struct As MIXERCONTROLDETAILS_UNSIGNED, ByVal cb As Long)
+    Private Declare Sub CopyPtrFromStruct Lib "kernel32" Alias "RtlMoveMemory" (ByVal ptr As Long, ByRef struct As MIXERCONTROLDETAILS_BOOLEAN, ByVal cb As Long)
     Private Declare Function GlobalAlloc Lib "kernel32" (ByVal wFlags As Long, ByVal dwBytes As Long) As Long
     Private Declare Function GlobalLock Lib "kernel32" (ByVal hMem As Long) As Long
     Private Declare Function GlobalFree Lib "kernel32" (ByVal hMem As Long) As Long
@@ -317,7 +321,11 @@ Public Class clsMixer
 
             ' intCaminhoRede holds the folder state: 0 means not checked yet, -1 means failed or
             ' in progress, and 1 means the local folders exist. Folders are created only while it
-            ' is 0, so this block runs once.
+            ' is 0, and it is set back to 0 when the month changes, so this block runs once a month.
+            If _verificaPastaGravacao <> mes Then
+                _verificaPastaGravacao = mes
+                varCliente.intCaminhoRede = 0
+            End If
             If varCliente.intCaminhoRede = 0 Then
                 Application.DoEvents()
                 ' Set to -1 first, so an exception while creating the local folders leaves the

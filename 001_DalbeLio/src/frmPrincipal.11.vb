@@ -278,12 +278,19 @@ Partial Public Class frmPrincipal
         varCliente.GravacaoIniciada = False
     End Sub
 
+    Private mesPastaGravacao As String
+
     Public Function VerificaPastaGravacao(ByVal CaminhoGravacaoAudio As String, Optional ByVal booForceLocal As Boolean = False) As String
         Dim dataAtual As String = DateTime.Now.ToString("yyyy-MM")
         Dim strRetorno As String
         Try
-            ' Zero means the folders have not been checked yet, so this block runs only once. It
-            ' is set to -1 first, so any MkDir failure leaves the local fallback in force.
+            ' Zero means the folders have not been checked yet; it is set back to 0 when the month
+            ' changes, so this block runs once a month. It is set to -1 first, so any MkDir failure
+            ' leaves the local fallback in force.
+            If mesPastaGravacao <> dataAtual Then
+                mesPastaGravacao = dataAtual
+                varCliente.intCaminhoRede = 0
+            End If
             If varCliente.intCaminhoRede = 0 Then
                 Application.DoEvents()
                 varCliente.intCaminhoRede = -1
