@@ -435,7 +435,7 @@ Public Class clsParametros
     ''' </summary>
     Public Property SenhaBanco() As String
         Get
-            Dim Ret As Object = LeINI("SenhaDataBase", strSenha)
+            Dim Ret As Object = LeINI("SenhaDataBase", "")
             ' An empty stored value returns strSenha as is, without decryption.
             If Ret = "" Then
                 Return strSenha
