@@ -26,13 +26,13 @@ Public Class clsSecurity
             IV = System.Text.Encoding.ASCII.GetBytes(prm_iv)
             Dim decryptor As ICryptoTransform = myRijndael.CreateDecryptor(key, IV)
             Dim sEncrypted As Byte() = Convert.FromBase64String(sEncryptedString)
-            ' The buffer has Length + 1 elements. With zero padding, the returned string ends in
-            ' Chr(0) characters.
+            ' The buffer has Length + 1 elements. The trailing Chr(0) characters left by zero padding
+            ' and the unused buffer space are trimmed from the returned string.
             Dim fromEncrypt() As Byte = New [Byte](sEncrypted.Length) {}
             Dim msDecrypt As New MemoryStream(sEncrypted)
             Dim csDecrypt As New CryptoStream(msDecrypt, decryptor, CryptoStreamMode.Read)
             csDecrypt.Read(fromEncrypt, 0, fromEncrypt.Length)
-            Return System.Text.Encoding.ASCII.GetString(fromEncrypt)
+            Return System.Text.Encoding.UTF8.GetString(fromEncrypt).TrimEnd(Chr(0))
         Catch ex As Exception
         End Try
     End Function
@@ -54,8 +54,8 @@ Public Class clsSecurity
         Dim encryptor As ICryptoTransform = myRijndael.CreateEncryptor(key, IV)
         Dim msEncrypt As New MemoryStream()
         Dim csEncrypt As New CryptoStream(msEncrypt, encryptor, CryptoStreamMode.Write)
-        ' ASCII encoding turns any non-ASCII character into "?" before encryption.
-        toEncrypt = System.Text.Encoding.ASCII.GetBytes(sToEncrypt)
+        ' UTF-8 encoding keeps non-ASCII characters; ASCII text gives the same bytes as before.
+        toEncrypt = System.Text.Encoding.UTF8.GetBytes(sToEncrypt)
         csEncrypt.Write(toEncrypt, 0, toEncrypt.Length)
         csEncrypt.FlushFinalBlock()
         encrypted = msEncrypt.ToArray()

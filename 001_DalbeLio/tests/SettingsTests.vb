@@ -10,10 +10,12 @@ Public Class SettingsTests
         Dim parametros As clsParametros = NaTela(Function() New clsParametros)
         parametros.LastGroup = "Vendas"
         parametros.TmpLinha = 3
+        parametros.SenhaBanco = "segredo"   ' kept encrypted
 
         Dim lidos As clsParametros = NaTela(Function() New clsParametros)
         Assert.Equal("Vendas", lidos.LastGroup)
         Assert.Equal(3, lidos.TmpLinha)
+        Assert.Equal("segredo", lidos.SenhaBanco)
         Assert.Contains("LastGroup=Vendas", File.ReadAllText(ini))
     End Sub
 
