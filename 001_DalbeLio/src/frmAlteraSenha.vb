@@ -64,7 +64,7 @@ Public Class frmAlteraSenha
             End If
         End If
 
-        If Trim(txtNovaSenha.Text.Trim) = "" Then
+        If Trim(txtNovaSenha.Text.Trim) = "" OrElse txtNovaSenha.Text.Contains(";") Then
             MsgBox(Logsistema_MSG_SenhaInvalida, MsgBoxStyle.Exclamation)
             Call txtNovaSenha.Focus()
             Exit Sub
