@@ -21,7 +21,7 @@ Public Class frmModuloWeb
     Const SET_FEATURE_ON_THREAD_TRUSTED = &H20
     Const SET_FEATURE_ON_THREAD_INTERNET = &H40
     Const SET_FEATURE_ON_THREAD_RESTRICTED = &H80
-    Public Declare Function CoInternetSetFeatureEnabled Lib "urlmon.dll" (ByVal FeatureEntry As Integer, ByVal dwFlags As Long, ByVal fEnable As Long) As Long
+    Public Declare Function CoInternetSetFeatureEnabled Lib "urlmon.dll" (ByVal FeatureEntry As Integer, ByVal dwFlags As Integer, ByVal fEnable As Integer) As Integer
 
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -44,11 +44,11 @@ Public Class frmModuloWeb
     End Sub
 
     ''' <summary>
-    ''' Closing a "powerdialing" window is cancelled and the form only hides, so the same instance
+    ''' When the user closes a "powerdialing" window, closing is cancelled and the form only hides, so the same instance
     ''' stays alive while automatic dialling runs. Other screen names close normally.
     ''' </summary>
     Private Sub frmModuloWeb_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If NomeTela = "powerdialing" Then
+        If NomeTela = "powerdialing" AndAlso e.CloseReason = CloseReason.UserClosing Then
             Me.Hide()
             e.Cancel = True
             ' Reset the main window's dialling button icon, since this window is no longer shown.
@@ -85,7 +85,7 @@ Public Class frmModuloWeb
     Public Function GetParUrl(ByVal Parametros As clsParametros) As String
         Return "&CG=" & varCliente.CodGrupo & _
         "&CA=" & varCliente.CodAgente & _
-        "&AP=" & varCliente.Apelido & _
+        "&AP=" & Uri.EscapeDataString(varCliente.Apelido & "") & _
         "&PP=" & Parametros.PortaIntegracao & _
         "&RA=" & Parametros.Ramal & _
         "&LE=" & Parametros.LinhaExterna & _
@@ -93,10 +93,10 @@ Public Class frmModuloWeb
         "&PS=" & Parametros.PortaPhoenixServer & _
         "&IP=" & varCliente.IPCliente & _
         "&PA=" & IIf(varCliente.PausaProdutiva = True, "PAUSA", "") & _
-        "&ER=" & frmPrincipal.lblMensagem.Text & _
+        "&ER=" & Uri.EscapeDataString(frmPrincipal.lblMensagem.Text & "") & _
         "&BP=" & IIf(Parametros.AgentePausa = True, 1, 0) & _
         "&VC=" & Mid(Application.ProductVersion, 1, 8) & _
-        "&PH=" & Application.StartupPath
+        "&PH=" & Uri.EscapeDataString(Application.StartupPath & "")
     End Function
 
     Private Sub WebBrowser_DocumentCompleted(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser.DocumentCompleted
