@@ -168,8 +168,11 @@ Public Class frmMotivoGravacao
 
             If Not lsvMotivos.SelectedItems Is Nothing Then
 
-                ' With no reason selected, Item(0) throws; the empty Catch hides the error and the
-                ' form stays open.
+                ' With no reason selected the attendant is warned and the form stays open.
+                If lsvMotivos.SelectedItems.Count = 0 Then
+                    MsgBox("Selecione o Motivo de Gravação!", MsgBoxStyle.Exclamation)
+                    Exit Sub
+                End If
                 varCliente.CodMotivoGravacao = CInt(lsvMotivos.SelectedItems.Item(0).Tag)
                 varCliente.DescMotivoGravacao = lsvMotivos.SelectedItems.Item(0).Text
                 varCliente.ObservacaoGravacao = Trim(txtobs.Text)
