@@ -48,6 +48,7 @@ Public Class frmMotivoPausa
             ' closes.
             varCliente.LiberaPausaProdutiva = 2
             If lsvMotivos.SelectedItems.Count > 0 Then
+                tmrFim.Enabled = False
                 Me.Hide()
                 frmPrincipal.lblEstadoAgente.Text = "Solicitação de Pausa"
                 frmPrincipal.WEB_SolicitarPausa(lsvMotivos.SelectedItems(0).Tag)
