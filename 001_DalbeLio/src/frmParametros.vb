@@ -114,9 +114,9 @@ Public Class frmParametros
         txtWav.Text = varParametros.ArquivoAudio
         txtPortaIntegracao.Text = varParametros.PortaIntegracao
         varParametros.ListDevice(dspaudio)
-        ' Setting SelectedIndex on an empty ComboBox throws, so the stored index is only applied
-        ' when ListDevice added devices. The stored index must also be below Items.Count.
-        If dspaudio.Items.Count > 0 Then dspaudio.SelectedIndex = varParametros.DispositivoAudio
+        ' Setting SelectedIndex past the listed devices throws, so the stored index is only applied
+        ' when it is below the Items.Count that ListDevice produced.
+        If dspaudio.Items.Count > varParametros.DispositivoAudio Then dspaudio.SelectedIndex = varParametros.DispositivoAudio
         ' Provisional only. The TipoIntegracao block below sets the radio that finally stays
         ' checked.
         Rad_tcpip.Checked = (varParametros.PortaIntegracao <> 0)
@@ -142,7 +142,7 @@ Public Class frmParametros
         chkQualificar.Checked = (varParametros.Qualificar <> 0)
         chkPowerDialing.Enabled = frmPrincipal.prtRefreshPowerDialing > 0
         ' A disabled PowerDialing box is forced off here. The block at "POP-UP PowerDialing" below
-        ' then sets Checked again from the stored value.
+        ' then sets Checked again from the stored value, keeping a disabled box off.
         If chkPowerDialing.Enabled Then chkPowerDialing.Checked = (varParametros.PowerDialing <> 0) Else chkPowerDialing.Checked = False
         chkretornoligacao.Checked = varParametros.RetornoLigacaoAbandonada
         ' Order matters here. Checking chkQualificarInternas or chkQualificarFechar fires a
@@ -207,7 +207,7 @@ Public Class frmParametros
         If varParametros.PowerDialing = 0 Then
             chkPowerDialing.Checked = False
         ElseIf varParametros.PowerDialing = 1 Then
-            chkPowerDialing.Checked = True
+            chkPowerDialing.Checked = chkPowerDialing.Enabled
         Else
             chkPowerDialing.Checked = False
         End If
@@ -626,6 +626,7 @@ Public Class frmParametros
         '---
         If (chkSenhaPABX.Checked = True) And txtSenhaPABX.Text.Trim.Length < 1 Then
             MsgBox(PARAMETROS_MSG_text_SenhaPABX, MsgBoxStyle.Exclamation, "Validação de Dados")
+            Exit Sub
         ElseIf MsgBox(PARAMETROS_MSG_Confparametros, MsgBoxStyle.Question + _
                       MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.No Then
             Exit Sub

@@ -205,6 +205,13 @@ Public Class DesktopJobTests
 
     <Fact>
     Public Sub SettingsScreenShowsAndSavesTheIni()
+        ' a device index saved for a sound card that is gone: the screen still shows, and saves
+        ' again, the settings that follow it
+        NaTela(Sub()
+                   Dim parametros As New clsParametros
+                   parametros.DispositivoAudio = 3
+                   parametros.URLIntegracao = "http://127.0.0.1/crm"
+               End Sub)
         SemEsperar(Sub() Clica("btnconfiguracao_Click", Principal().btnconfiguracao))
         Assert.True(Aguarda(Function() NaTela(Function() Formularios.frmParametros.Visible)))
         Assert.Equal("15500", NaTela(Function() Formularios.frmParametros.txtPortaPhoenixServer.Text))
@@ -214,7 +221,13 @@ Public Class DesktopJobTests
                    Formularios.frmParametros.btngravar.PerformClick()
                End Sub)
         Assert.True(Aguarda(Function() NaTela(Function() New clsParametros().TmpLinha) = 2))
-        NaTela(Sub() Formularios.frmParametros.Close())
+        Assert.Equal("http://127.0.0.1/crm", NaTela(Function() New clsParametros().URLIntegracao))
+        NaTela(Sub()
+                   Formularios.frmParametros.Close()
+                   Dim parametros As New clsParametros
+                   parametros.DispositivoAudio = 0
+                   parametros.URLIntegracao = ""
+               End Sub)
     End Sub
 
     <Fact>
