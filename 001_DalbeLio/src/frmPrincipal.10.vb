@@ -43,6 +43,7 @@ Partial Public Class frmPrincipal
                 End With
             End If
         Catch ex As Exception
+            If Parametros.AtivarLOG Then LogStep("ERRO => WEB_Qualificar(Exception) => " & ex.Message, colRetorno)
         End Try
     End Sub
 
@@ -61,6 +62,10 @@ Partial Public Class frmPrincipal
             If IsNumeric(txtAssinante.Text) Then strDiscagem = txtAssinante.Text
         End If
     End Sub
+
+    <DllImport("Gdi32.dll", EntryPoint:="DeleteObject")>
+    Private Shared Function DeleteObject(hObject As IntPtr) As Boolean
+    End Function
 
     Public Function WEB_VerificarAgenda() As Boolean
         Dim strCodGrupo As Object
@@ -81,7 +86,13 @@ Partial Public Class frmPrincipal
                 lblAgenda.Text = Val(strStatus)
                 ' Clips the label to a rounded rectangle inset by 2 pixels on each side. This is
                 ' applied only when there are appointments to show.
-                If lblAgenda.Visible Then lblAgenda.Region = Region.FromHrgn(CreateRoundRectRgn(2, 2, lblAgenda.Width - 2, lblAgenda.Height - 2, 5, 1))
+                If lblAgenda.Visible Then
+                    Dim hRgn As IntPtr = CreateRoundRectRgn(2, 2, lblAgenda.Width - 2, lblAgenda.Height - 2, 5, 1)
+                    Dim rgnAnterior As Region = lblAgenda.Region
+                    lblAgenda.Region = Region.FromHrgn(hRgn)
+                    DeleteObject(hRgn)
+                    If rgnAnterior IsNot Nothing Then rgnAnterior.Dispose()
+                End If
 
                 lblAgenda.Top = 2
                 lblAgenda.Left = 15
@@ -464,13 +475,15 @@ Partial Public Class frmPrincipal
                     If Microsoft.VisualBasic.Strings.Right(strURL.ToString, 1) = "/" Then strURL = Mid(strURL.ToString, 1, Len(strURL.ToString) - 1)
                     strURL = strURL & "/att_phoenix.php?KEY=fX8VjbP6o8PhVH1q_fBYHm7qGry_BhtZUfSynQ..&SP=" & intMotivoPausa & .GetParUrl(Parametros)
                     strURL = Replace(strURL, "//att", "/att")
+                    AddHandler .WebBrowser.DocumentCompleted, Sub(s As Object, ev As WebBrowserDocumentCompletedEventArgs) Me.BeginInvoke(New MethodInvoker(AddressOf FrmWebPausa.Dispose))
                     .WebBrowser.Navigate(strURL)
                     If Parametros.AtivarLOG Then LogStep("WEB_SolicitarPausa => " & strURL)
-
+                Else
+                    FrmWebPausa.Dispose()
                 End If
             End With
         Catch ex As Exception
-
+            FrmWebPausa.Dispose()
         End Try
     End Sub
 

@@ -1,7 +1,7 @@
 /* STAND-IN for Windows' Gdi32.dll: CreateRoundRectRgn, whose region handle the client gives to
  * Region.FromHrgn. On Mono a region handle is a region of libgdiplus (GdipCreateRegionHrgn copies
  * the region it points at), so the rounded rectangle is built there: a path of four corner arcs
- * (ellipses w x h), closed, made a region. */
+ * (ellipses w x h), closed, made a region; DeleteObject deletes such a region. */
 #include <dlfcn.h>
 #include <stdint.h>
 typedef int (*create_path_t)(int, void **);
@@ -27,4 +27,11 @@ intptr_t CreateRoundRectRgn(int left, int top, int right, int bottom, int w, int
     region_path(path, &region);
     delete_path(path);
     return (intptr_t)region;
+}
+
+/* DeleteObject frees the region handle once Region.FromHrgn has copied it. */
+int DeleteObject(intptr_t handle) {
+    void *gdiplus = dlopen("libgdiplus.so.0", RTLD_NOW);
+    int (*delete_region)(void *) = gdiplus ? (int (*)(void *))dlsym(gdiplus, "GdipDeleteRegion") : 0;
+    return handle && delete_region && delete_region((void *)handle) == 0;
 }
