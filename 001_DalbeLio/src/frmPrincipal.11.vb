@@ -40,7 +40,11 @@ Partial Public Class frmPrincipal
                         Me.ToolTip1.SetToolTip(Me.btnabandonadas, "[" & CStr(Val(lblPerdas.Text)) & "] " & AGENTE_TIP_Toolabandonadas)
                         ' Rounds the label corners with an inset of 2 px; for a 20x16 label the
                         ' region runs from (2,2) to (18,14).
-                        Me.lblPerdas.Region = System.Drawing.Region.FromHrgn(CreateRoundRectRgn(2, 2, lblPerdas.Width - 2, lblPerdas.Height - 2, 5, 1))
+                        Dim hRgn As IntPtr = CreateRoundRectRgn(2, 2, lblPerdas.Width - 2, lblPerdas.Height - 2, 5, 1)
+                        Dim rgnAnterior As System.Drawing.Region = Me.lblPerdas.Region
+                        Me.lblPerdas.Region = System.Drawing.Region.FromHrgn(hRgn)
+                        DeleteObject(hRgn)
+                        If rgnAnterior IsNot Nothing Then rgnAnterior.Dispose()
                     Else
                         Me.ToolTip1.SetToolTip(Me.btnabandonadas, AGENTE_TIP_Toolabandonadas)
                     End If
@@ -181,6 +185,7 @@ Partial Public Class frmPrincipal
                     End With
                 End If
             Catch ex As Exception
+                If Parametros.AtivarLOG Then LogStep("ERRO => WEB_MostrarAgenda(Exception) => " & ex.Message, colRetorno)
             End Try
         End If
     End Sub
@@ -248,7 +253,9 @@ Partial Public Class frmPrincipal
                 End If
             End If
         Catch ex As Exception
-            If Parametros.AtivarLOG Then LogStep(Parametros.Ramal & " => GravacaoIniciar [" & Now() & "]", colRetorno)
+            codAtendimentoAnterior = ""
+            varCliente.GravacaoIniciada = False
+            If Parametros.AtivarLOG Then LogStep(Parametros.Ramal & " => GravacaoIniciar [" & Now() & "] => " & ex.Message, colRetorno)
         End Try
     End Sub
 
