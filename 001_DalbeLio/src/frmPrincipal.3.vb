@@ -25,6 +25,7 @@ Partial Public Class frmPrincipal
             GoTo ErroSocket
         Else
             Recebidos = clientSocket.EndReceive(ar)
+            If Recebidos = 0 Then GoTo ErroSocket
 
             Pacote = ""
             ' colBuff carries data across callbacks, so a packet split over two receives is
@@ -505,15 +506,14 @@ ErroSocket:
 
         f = FreeFile()
 
-        ' The same temp.url in the application folder is overwritten on each call, so the folder
-        ' must be writable.
-        FileOpen(f, My.Application.Info.DirectoryPath & "\temp.url", OpenMode.Output)
+        ' The same temp.url in the user's temp folder is overwritten on each call.
+        FileOpen(f, System.IO.Path.Combine(System.IO.Path.GetTempPath(), "temp.url"), OpenMode.Output)
         PrintLine(f, "[InternetShortcut]")
         PrintLine(f, "URL=" & strURL)
         FileClose(f)
         ' The browser is reached through an Internet Shortcut file opened by shdocvw's OpenURL,
         ' not by passing the address directly.
-        s = Shell("rundll32.exe shdocvw.dll,OpenURL " & My.Application.Info.DirectoryPath & "\temp.url", AppWinStyle.NormalFocus)
+        s = Shell("rundll32.exe shdocvw.dll,OpenURL " & System.IO.Path.Combine(System.IO.Path.GetTempPath(), "temp.url"), AppWinStyle.NormalFocus)
     End Sub
 
 #End Region

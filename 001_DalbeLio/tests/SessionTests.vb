@@ -715,7 +715,7 @@ Public Class DesktopJobTests
 
     <Fact>
     Public Sub UrlIntegrationOpensTheAddressOfTheRing()
-        Dim atalho As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp.url")
+        Dim atalho As String = IO.Path.Combine(IO.Path.GetTempPath(), "temp.url")
         IO.File.Delete(atalho)
         NaTela(Sub()
                    Dim parametros As New clsParametros
