@@ -452,9 +452,9 @@ Public Class clsMixer
                 Componente = "passo 3"
 
                 If AtivarLOG Then LogStep("Log Ativo [salvando cópia wav]: " & Application.StartupPath & "\" & strNovoArquivoGravacao & ".wav", Nothing)
-                ' A nonzero Linux value prefixes the local folder with "smb:" for the copy.
+                ' A nonzero Linux value copies to the local folder as it is, too.
                 If Linux Then
-                    FileCopy(Application.StartupPath & "\" & strNovoArquivoGravacao & ".mp3", "smb:" & VerificaPastaGravacao(CaminhoGravacaoAudio, True) & strNovoArquivoGravacao & ".mp3")
+                    FileCopy(Application.StartupPath & "\" & strNovoArquivoGravacao & ".mp3", VerificaPastaGravacao(CaminhoGravacaoAudio, True) & strNovoArquivoGravacao & ".mp3")
                 Else
                     FileCopy(Application.StartupPath & "\" & strNovoArquivoGravacao & ".mp3", VerificaPastaGravacao(CaminhoGravacaoAudio, True) & strNovoArquivoGravacao & ".mp3")
                 End If

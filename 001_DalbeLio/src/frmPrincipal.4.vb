@@ -69,15 +69,15 @@ Partial Public Class frmPrincipal
                 varCliente.GravacaoHabilitada = Me.get_FileSize(arq_mp3) ' GravacaoHabilitada recebe o tamanho do arquivo mp3 antes da movimentação
                 If AtivarLOG Then
                     If Parametros.Linux Then
-                        LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => smb:" & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)
+                        LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => " & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)
                     Else
                         LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => " & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)
                     End If
                 End If
 
                 If Parametros.Linux Then
-                    ' When the server runs Linux, the destination gets an "smb:" prefix.
-                    FileCopy(arq_mp3, "smb:" & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3")
+                    ' When the server runs Linux, the shared folder path is used as it is.
+                    FileCopy(arq_mp3, arq_dst & "Ligacoes\" & strArqGravacao & ".mp3")
                 Else
                     FileCopy(arq_mp3, arq_dst & "Ligacoes\" & strArqGravacao & ".mp3")
                 End If
@@ -156,13 +156,13 @@ Partial Public Class frmPrincipal
                 vDataHora & "_" & String.Format("{0:00000000}", Val(lblCodAtendimento.Text))
 
         lngNsu = NSU()
-        ' Packet 18 is framed by Chr(3) and Chr(7) with ';' between fields. A value holding ';',
-        ' such as free-text observations, shifts every later field. The start time is sent as
-        ' MM/dd/yyyy HH:mm:ss.
+        ' Packet 18 is framed by Chr(3) and Chr(7) with ';' between fields. Any ';' in the
+        ' free-text observation is sent as ',' so later fields keep their place. The start time is
+        ' sent as MM/dd/yyyy HH:mm:ss.
         pacote = Chr(3) & "18" & ";" & _
                  lngNsu & ";" & _
                  varCliente.CodMotivoGravacao & ";" & _
-                 varCliente.ObservacaoGravacao & ";" & _
+                 Replace(varCliente.ObservacaoGravacao, ";", ",") & ";" & _
                  Format(varCliente.HoraInicioGravacao, "MM/dd/yyyy HH:mm:ss") & ";" & _
                  arq_dst & ";" & _
                  varCliente.CodigoAtendimento & ";" & _
