@@ -135,7 +135,7 @@ Partial Public Class frmPrincipal
 
                 'DDD + numero (obtem da central)
                 If varCliente.UltimaLista <> Trim(colPacote(7)) Then
-                    If Mid(Trim(colPacote(7)), 2) = varCliente.DDDLocal Then
+                    If Mid(Trim(colPacote(7)), 1, 2) = varCliente.DDDLocal Then
                         AdicionaChamada(Mid(Trim(colPacote(7)), 3), "R", "E")
                     Else
                         AdicionaChamada(Trim(colPacote(7)), "R", "E")
@@ -272,7 +272,7 @@ Partial Public Class frmPrincipal
                 If Len(txtAssinante.Tag) > 7 Then
 
                     If colPacote(4) <> colPacote(5) Then
-                        If colPacote(4) <> Parametros.Ramal Then
+                        If colPacote(4) <> Parametros.Ramal And colPacote(5) <> Parametros.Ramal Then
                             Exit Sub
                         End If
                     End If
@@ -383,7 +383,7 @@ Partial Public Class frmPrincipal
                 txtAssinante.Text = colPacote(7)
 
                 'DDD + numero (obtem da central)
-                If Mid(Trim(colPacote(7)), 2) = varCliente.DDDLocal Then
+                If Mid(Trim(colPacote(7)), 1, 2) = varCliente.DDDLocal Then
                     AdicionaChamada(Mid(Trim(colPacote(7)), 3), "R", "E")
                 Else
                     AdicionaChamada(Trim(colPacote(7)), "R", "E")
@@ -394,7 +394,6 @@ Partial Public Class frmPrincipal
                 AdicionaChamada("NAO IDENTIFICADA", "R", "E")
             End If
 
-            txtAssinante.Text = ""
             'Manda para integração
             If Not IsNothing(SocketIntegracao) Then
                 If SocketIntegracao.Connected Then

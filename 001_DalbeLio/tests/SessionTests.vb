@@ -709,6 +709,11 @@ Public Class DesktopJobTests
         Assert.True(Aguarda(Function() NaTela(Function() Principal().toolConferencia.Checked)))
         NaTela(Sub() Principal().toolConferencia.Checked = False)
         Servidor.Envia("0;2;0;;;;;;0;0;")
+        ' a call waiting behind the current one shows its caller
+        NaTela(Sub() Principal().txtAssinante.Text = "")
+        Servidor.Envia("0;2;193;201;202;;1133334444;Atendimento;0;0;")
+        Assert.True(Aguarda(Function() NaTela(Function() Principal().txtAssinante.Text) = "1133334444"))
+        Servidor.Envia("0;2;0;;;;;;0;0;")
         Assert.Equal(AGENTE_MSG_LIGACAO_EXTERNA, textos(66))
         Assert.Equal(AGENTE_MSG_OCUPADO_EXTERNA, textos(129))
     End Sub
