@@ -244,7 +244,7 @@ Partial Public Class frmPrincipal
             Dim strPrimeiraChamada As String
             Dim strChamadaNoArquivo As String
             Dim strTempString As String
-            strPrimeiraChamada = "31/12/2020 23:59:59"
+            strPrimeiraChamada = Date.MaxValue.ToString()
             Dim intIndiceNoArquivo As Integer
             ' There are 500 slots per section. Every empty slot resets the search, so the last
             ' empty slot wins. Filled slots are compared only while no empty slot has been seen
@@ -384,8 +384,11 @@ Partial Public Class frmPrincipal
                 frmWebForm.WebBrowser.Navigate(TempLogoff)
                 Me.Hide()
                 ' This keeps the process alive for 2 seconds after the logout page is requested.
-                ' The UI thread is blocked during the wait.
-                System.Threading.Thread.Sleep(2000)
+                ' Messages are pumped during the wait so the browser can process the request.
+                For intEspera As Integer = 1 To 40
+                    Application.DoEvents()
+                    System.Threading.Thread.Sleep(50)
+                Next
             End If
             varCliente.AgenteDesligou = True
             varCliente.Apelido = "FIM"
