@@ -267,7 +267,6 @@ Partial Public Class frmPrincipal
 
                 'testa se caiu no bip retencao para tentar novamente com * + Ramal
                 Threading.Thread.Sleep(100)
-                varCliente.RamalSaiuDoGancho = True
                 If Not varCliente.RamalSaiuDoGancho Then
                     Call EnviaPacoteDiscaPeloRamal(Chr(254), 0, "")
                     iIntervalor = 0
@@ -359,10 +358,10 @@ FazerDeNovo:
             Else
                 ' Only a recording started from this button, marked by the Tag, can be ended here.
                 If Toolregistrar_ligacao.Tag = "Gravação Manual" Then
-                    Toolregistrar_ligacao.Tag = ""
                     If MsgBox(AGENTE_MSG_CONFFIMGRAVACAO, MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.No Then
                         Exit Sub
                     End If
+                    Toolregistrar_ligacao.Tag = ""
                     FinalizarGravacaoProcesso(False)
                 End If
             End If
@@ -454,8 +453,8 @@ FazerDeNovo:
     End Sub
     Private Sub Hora_data_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Hora_data.Tick
         If Me.Visible Then
-            ' "hh" is the 12-hour clock with no AM/PM, so 14:05 shows as 02:05.
-            lbldata.Text = Date.Now.ToString("dd/MM/yyyy hh:mm:ss")
+            ' "HH" is the 24-hour clock, so 14:05 shows as 14:05.
+            lbldata.Text = Date.Now.ToString("dd/MM/yyyy HH:mm:ss")
         End If
     End Sub
 
@@ -595,10 +594,10 @@ FazerDeNovo:
     Private Function GetParUrl(ByVal Parametros As clsParametros) As String
 
         ' Every pair starts with "&", so callers append this after a query that already has a key
-        ' or "?". Values are concatenated as they are, PA is "PAUSA" or empty, and VC holds the
+        ' or "?". AP, ER and PH are URL-encoded, PA is "PAUSA" or empty, and VC holds the
         ' first 8 characters of the version.
-        GetParUrl = "&CG=" & varCliente.CodGrupo & "&CA=" & varCliente.CodAgente & "&AP=" & varCliente.Apelido & "&PP=" & Parametros.PortaIntegracao & "&RA=" & Parametros.Ramal & "&LE=" & Parametros.LinhaExterna & "&OP=" & varCliente.OperadoraPadrao & "&PS=" & Parametros.PortaPhoenixServer & "&IP=" & varCliente.IPCliente & "&PA=" & _
-                    IIf(varCliente.PausaProdutiva, "PAUSA", "") & "&ER=" & lblMensagem.Text & "&VC=" & Mid(Application.ProductVersion, 1, 8) & "&PH=" & Application.StartupPath
+        GetParUrl = "&CG=" & varCliente.CodGrupo & "&CA=" & varCliente.CodAgente & "&AP=" & Uri.EscapeDataString(varCliente.Apelido & "") & "&PP=" & Parametros.PortaIntegracao & "&RA=" & Parametros.Ramal & "&LE=" & Parametros.LinhaExterna & "&OP=" & varCliente.OperadoraPadrao & "&PS=" & Parametros.PortaPhoenixServer & "&IP=" & varCliente.IPCliente & "&PA=" & _
+                    IIf(varCliente.PausaProdutiva, "PAUSA", "") & "&ER=" & Uri.EscapeDataString(lblMensagem.Text & "") & "&VC=" & Mid(Application.ProductVersion, 1, 8) & "&PH=" & Uri.EscapeDataString(Application.StartupPath & "")
 
     End Function
 
