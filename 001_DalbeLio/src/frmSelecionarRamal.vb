@@ -129,7 +129,7 @@ Public Class frmSelecionarRamal
             ' - 2 keeps i + 2 in range; with Count = 10 the loop visits 4 and 7, and 7 + 2 = 9.
             For i = 4 To colPacote.Count() - 2 Step 3
                 ' Rows are keyed "i" & extension, so the same extension always maps to one row.
-                If IsNothing(lsvRamal.Items.Item("i" & colPacote(i))) Then
+                If (Val(colPacote.Item(i)) > -1) AndAlso IsNothing(lsvRamal.Items.Item("i" & colPacote(i))) Then
 
 
                     If colPacote(i + 2) = enumEstado.ictiLIN_LIVR Then
