@@ -74,7 +74,7 @@ Public Class frmWEBCTI
     Public Function GetParUrl(ByVal Parametros As clsParametros) As String
         GetParUrl = "&CG=" & varCliente.CodGrupo & _
                     "&CA=" & varCliente.CodAgente & _
-                    "&AP=" & varCliente.Apelido & _
+                    "&AP=" & Uri.EscapeDataString(varCliente.Apelido & "") & _
                     "&PP=" & Parametros.PortaIntegracao & _
                     "&RA=" & Parametros.Ramal & _
                     "&LE=" & Parametros.LinhaExterna & _
@@ -82,10 +82,10 @@ Public Class frmWEBCTI
                     "&PS=" & Parametros.PortaPhoenixServer & _
                     "&IP=" & varCliente.IPCliente & _
                     "&PA=" & IIf(varCliente.PausaProdutiva, "PAUSA", "") & _
-                    "&ER=" & frmPrincipal.lblMensagem.Text & _
+                    "&ER=" & Uri.EscapeDataString(frmPrincipal.lblMensagem.Text & "") & _
                     "&BP=" & IIf(Parametros.AgentePausa, 1, 0) & _
                     "&VC=" & Application.ProductVersion & _
-                    "&PH=" & Application.StartupPath
+                    "&PH=" & Uri.EscapeDataString(Application.StartupPath & "")
     End Function
 
     Private Sub WebBrowser_DocumentCompleted(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser.DocumentCompleted
