@@ -47,14 +47,14 @@ Public Class frmWebForm
     End Sub
 
     ''' <summary>
-    ''' Only "powerdialing" cancels the close. "perdas" tells the main window and then lets the
+    ''' Only "powerdialing" cancels a user's close. "perdas" tells the main window and then lets the
     ''' close go ahead, and any other name closes normally.
     ''' </summary>
     Private Sub frmWebForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         '********************************************************************************
         'Propósito: Impede que a tela seja fechada, apenas ocultando-a.
         '********************************************************************************
-        If NomeTela = "powerdialing" Then
+        If NomeTela = "powerdialing" AndAlso e.CloseReason = CloseReason.UserClosing Then
             Me.Hide()
             e.Cancel = True
         ElseIf NomeTela = "perdas" Then
@@ -104,7 +104,7 @@ Public Class frmWebForm
         Return _
             "&CG=" & varCliente.CodGrupo &
             "&CA=" & varCliente.CodAgente &
-            "&AP=" & varCliente.Apelido &
+            "&AP=" & Uri.EscapeDataString(varCliente.Apelido & "") &
             "&PP=" & Parametros.PortaIntegracao &
             "&RA=" & Parametros.Ramal &
             "&LE=" & Parametros.LinhaExterna &
@@ -112,10 +112,10 @@ Public Class frmWebForm
             "&PS=" & Parametros.PortaPhoenixServer &
             "&IP=" & varCliente.IPCliente &
             "&PA=" & IIf(varCliente.PausaProdutiva, "PAUSA", "") &
-            "&ER=" & frmPrincipal.lblMensagem.Text &
+            "&ER=" & Uri.EscapeDataString(frmPrincipal.lblMensagem.Text & "") &
             "&BP=" & IIf(Parametros.AgentePausa, 1, 0) &
             "&VC=" & Mid(Application.ProductVersion, 1, 8) &
-            "&PH=" & Application.StartupPath
+            "&PH=" & Uri.EscapeDataString(Application.StartupPath & "")
     End Function
 
     ''' <summary>
