@@ -37,6 +37,7 @@ Public Class frmWebPerdas
         '********************************************************************************
         'Propósito: Impede que a tela seja fechada, apenas ocultando-a.
         '********************************************************************************
+        If e.CloseReason <> CloseReason.UserClosing Then Exit Sub
         If NomeTela = "powerdialing" Then
             Me.Hide()
             e.Cancel = True
@@ -83,7 +84,7 @@ Public Class frmWebPerdas
         Return _
             "&CG=" & varCliente.CodGrupo &
             "&CA=" & varCliente.CodAgente &
-            "&AP=" & varCliente.Apelido &
+            "&AP=" & Uri.EscapeDataString(varCliente.Apelido & "") &
             "&PP=" & Parametros.PortaIntegracao &
             "&RA=" & Parametros.Ramal &
             "&LE=" & Parametros.LinhaExterna &
@@ -91,10 +92,10 @@ Public Class frmWebPerdas
             "&PS=" & Parametros.PortaPhoenixServer &
             "&IP=" & varCliente.IPCliente &
             "&PA=" & IIf(varCliente.PausaProdutiva, "PAUSA", "") &
-            "&ER=" & frmPrincipal.lblMensagem.Text &
+            "&ER=" & Uri.EscapeDataString(frmPrincipal.lblMensagem.Text) &
             "&BP=" & IIf(Parametros.AgentePausa, 1, 0) &
             "&VC=" & Mid(Application.ProductVersion, 1, 8) &
-            "&PH=" & Application.StartupPath
+            "&PH=" & Uri.EscapeDataString(Application.StartupPath)
     End Function
 
     Private Sub WebBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser.DocumentCompleted
