@@ -1,6 +1,6 @@
 ''' <summary>
-''' Idomapausa sets these fields only for Brazil and the listed Latin American regions. In any other
-''' region they keep their earlier values, which are Nothing if nothing has assigned them yet.
+''' Idomapausa sets these fields for Brazil and the listed Latin American regions. Any other
+''' region gets the English captions.
 ''' </summary>
 Module modMotivoPausa
     Public PAUSA_TITULO As String
@@ -56,6 +56,13 @@ Module modMotivoPausa
                 PAUSA_TIP_cmdDiscar = "Pause Client"
                 PAUSA_TIP_ListView1 = "Select Pause"
             Else
+                PAUSA_TITULO = "LanmeZo Cliente - Pausa Produtiva"
+                PAUSA_ROT_TITULO = "Select Productive Pause!"
+                PAUSA_ROT_SAIR = "Cancel"
+                PAUSA_ROT_PAUSA = "Save"
+                PAUSA_TIP_cmdSair = "Exit"
+                PAUSA_TIP_cmdDiscar = "Pause Client"
+                PAUSA_TIP_ListView1 = "Select Pause"
             End If
         End If
     End Sub
