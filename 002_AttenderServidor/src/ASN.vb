@@ -255,6 +255,7 @@ Public Class ASN
 
         Case BER_UNIV_CODE.OCTETSTRING_TAG_CODE
           lConteudo = FromHex(Value)
+          If IsNothing(lConteudo) Then Array.Resize(lConteudo, 0)
 
         Case BER_UNIV_CODE.IA5STRING_TAG_CODE
           'Setar String 
@@ -528,7 +529,7 @@ Public Class ASN
     Dim Data() As Byte
     Array.Resize(Data, 3)
     Data(0) = &H1F
-    Data(1) = (cd >> 7) And &H3F
+    Data(1) = ((cd >> 7) And &H7F) Or &H80
     Data(2) = cd And &H7F
     Return Data
   End Function
@@ -566,14 +567,14 @@ Public Class ASN
     If IsNothing(buff) Then Array.Resize(buff, 0)
     If buff.Length = 0 Then Return Nothing
 
-    If (buff(0) And &HE0) <> &H1F Then
+    If (buff(0) And &H1F) <> &H1F Then
       Array.Resize(TagId, 1)
       TagId(0) = buff(0)
     Else
       For i = 0 To UBound(buff)
         Array.Resize(TagId, i + 1)
         TagId(i) = buff(i)
-        If buff(i) <= &H7F Then Exit For
+        If i > 0 AndAlso buff(i) <= &H7F Then Exit For
       Next
     End If
     rez = TagId
@@ -585,6 +586,8 @@ Public Class ASN
       lUniCode = rez(0) And &H1F
     ElseIf rez.Length = 2 Then
       lUniCode = rez(1) And &H7F
+    ElseIf rez.Length = 3 Then
+      lUniCode = ((CInt(rez(1)) And &H7F) << 7) Or (CInt(rez(2)) And &H7F)
     End If
     Return TagId
   End Function
