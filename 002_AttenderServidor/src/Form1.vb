@@ -25,9 +25,12 @@ Public Class Form1
         Dim o As New clsServidor
         ' The flag is checked only between calls, so o.Servidor must return before the loop can
         ' stop.
-        Do Until FinalizaThread
-            o.Servidor()
-        Loop
+        Try
+            Do Until FinalizaThread
+                o.Servidor()
+            Loop
+        Catch ex As Exception
+        End Try
         o = Nothing
         Dim l As New clsLog()
         l.LogErro(Nothing, "Servidor", IIf(FinalizaThread, "Finalizado pelo Usuário", "Falha, Sistema Finalizado"))
