@@ -361,9 +361,10 @@ Public Class ROSE
             End Get
             Set(ByVal value As Integer)
                 lparameter = value
-                ' The Dictionary indexer throws KeyNotFoundException for a code with no entry.
-                ' lparameter has already taken the new value by then.
-                ldescricao = operatonsErrors(lparameter)
+                ' A code with no entry in the table leaves descricao as Nothing.
+                If Not operatonsErrors.TryGetValue(lparameter, ldescricao) Then
+                    ldescricao = Nothing
+                End If
             End Set
         End Property
 
