@@ -256,6 +256,7 @@ Public Class clsData
             Dim strSQLString As String
             Dim coll As New Collection
 
+            SyncLock rsServicoGrupo
             contServicoAgente -= 1
 
             If contServicoAgente < 1 Then
@@ -279,6 +280,7 @@ Public Class clsData
                 End If
 
             Next
+            End SyncLock
 
             Return coll
 
@@ -934,6 +936,7 @@ Public Class clsData
 
             Dim bolInterurb As Boolean = IIf(rsPermissao("DiscInterurb").ToString = "1", True, False)
             Dim bolLocal As Boolean = IIf(rsPermissao("DiscLocal").ToString = "1", True, False)
+            Dim bolInternac As Boolean = IIf(rsPermissao("DiscInternac").ToString = "0", False, True)
             If rsPermissao("OutrosPrefix").ToString = "1" Then
                 'Verifica se pode discar em CODs especificos
                 strSQLString = "SELECT Count(*) AS Total FROM Cti_Permissao_Espec (NOLOCK) WHERE IdAcesso=" & lngCodAcesso
@@ -1202,7 +1205,7 @@ Public Class clsData
 
             If Left(strTelefone, 2) = "00" Then
                 'Internacional
-                If rsPermissao("DiscInternac").ToString = "0" Then
+                If Not bolInternac Then
                     conexaoODBCServ.Close()
                     rsPermissao = Nothing
                     Return False
@@ -1236,6 +1239,7 @@ Public Class clsData
                 End If
             Else
 
+                strAux = strTelefone
                 If strTelefone.Length > 10 Then
                     'Interurbano
                     If Not bolInterurb Then
@@ -1251,7 +1255,7 @@ Public Class clsData
                         rsPermissao = Nothing
                         Return False
                     End If
-                    strTelefone = ConsultaDDDLocal() & strTelefone
+                    strAux = "021" & ConsultaDDDLocal() & strTelefone
 
                 End If
                 'Só vai verificar cadastros de DDD se DDD estiver cadastrado na acesso para o segmento
@@ -1264,13 +1268,13 @@ Public Class clsData
                 rsPermissao.Read()
                 If rsPermissao("Total").ToString <> 0 Then
                     strSQLString = "SELECT * FROM Cti_Permissao_DDD (NOLOCK) WHERE IdAcesso=" & lngCodAcesso & " AND CodDDD=?"
-                    RSODBCSQL.Parameters.AddWithValue("CodDDD", CLng(Mid(strTelefone, 4, 2)))
+                    RSODBCSQL.Parameters.AddWithValue("CodDDD", CLng(Mid(strAux, 4, 2)))
                     conexaoODBCServ.Close()
                     RSODBCSQL.CommandText = strSQLString
                     conexaoODBCServ.Open()
                     rsPermissao = RSODBCSQL.ExecuteReader()
                     If Not rsPermissao.Read Then
-                        If Not ConsultaDDDLocal() = Mid(strTelefone, 4, 2) Then
+                        If Not ConsultaDDDLocal() = Mid(strAux, 4, 2) Then
                             conexaoODBCServ.Close()
                             rsPermissao = Nothing
                             Return False
@@ -1279,19 +1283,19 @@ Public Class clsData
                         If rsPermissao("NumPrefixo").ToString <> "" Then
                             RSODBCSQL.Parameters.Clear()
                             strSQLString = "SELECT * FROM Cti_Permissao_DDD (NOLOCK) WHERE IdAcesso=" & lngCodAcesso & " AND CodDDD=? "
-                            RSODBCSQL.Parameters.AddWithValue("CodDDD", CLng(Mid(strTelefone, 4, 2)))
-                            If Len(Trim(strTelefone)) >= 6 Then
+                            RSODBCSQL.Parameters.AddWithValue("CodDDD", CLng(Mid(strAux, 4, 2)))
+                            If Len(Trim(strAux)) >= 6 Then
                                 strSQLString = strSQLString & "AND (NumPrefixo=?"
-                                RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strTelefone, 6, 1)))
-                                If Len(Trim(strTelefone)) >= 7 Then
+                                RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strAux, 6, 1)))
+                                If Len(Trim(strAux)) >= 7 Then
                                     strSQLString = strSQLString & " OR NumPrefixo=?"
-                                    RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strTelefone, 6, 2)))
-                                    If Len(Trim(strTelefone)) >= 8 Then
+                                    RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strAux, 6, 2)))
+                                    If Len(Trim(strAux)) >= 8 Then
                                         strSQLString = strSQLString & " OR NumPrefixo=?"
-                                        RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strTelefone, 6, 3)))
-                                        If Len(Trim(strTelefone)) >= 9 Then
+                                        RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strAux, 6, 3)))
+                                        If Len(Trim(strAux)) >= 9 Then
                                             strSQLString = strSQLString & " OR NumPrefixo=?"
-                                            RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strTelefone, 6, 4)))
+                                            RSODBCSQL.Parameters.AddWithValue("NumPrefixo", CLng(Mid(strAux, 6, 4)))
                                         End If
                                     End If
                                 End If
@@ -1513,6 +1517,7 @@ Public Class clsData
         conexaoODBCServ = New OdbcConnection(objParametro.StringConexao)
         RSODBCSQL = conexaoODBCServ.CreateCommand
 
+        Try
         conexaoODBCServ.Open()
         strSQLString = "SELECT NumMaxPausa FROM Cti_Grupo(NOLOCK) WHERE CodGrupo=" & lngCodGrupo
         RSODBCSQL.CommandText = strSQLString
@@ -1526,6 +1531,9 @@ Public Class clsData
         End If
 
         Return CInt(rsTempo("NumMaxPausa"))
+        Finally
+            If Not conexaoODBCServ Is Nothing Then CType(conexaoODBCServ, IDisposable).Dispose()
+        End Try
 
     End Function
 
@@ -1726,6 +1734,7 @@ Public Class clsData
 
         rsRetorno.Close()
         rsRetorno = Nothing
+        conexaoODBCServ.Close()
 
         Return collRetorno
 
@@ -2203,7 +2212,7 @@ Public Class clsData
                 xmlResp = rsRegistro("XmlResp").ToString.Trim
             End If
         Catch ex As Exception
-
+            objLog.LogErro(ex, "clsData", "ConsultaRegistroURA")
         End Try
         conexaoODBCServ.Close()
 

@@ -54,7 +54,13 @@ Public Class TelephonyTests
             ' as the desktop dials with the model Draravo: the line's access code, then the digits
             maria.Pede(9, "0", Atender, "1", "0")
             Assert.NotNull(maria.Estado(16))
-            maria.Pede(9, "0", Digitos, "1", "99887766")
+            ' a local number is allowed by the company's own area code, also beside another area's row
+            Banco.Executa("INSERT INTO cti_permissao_ddd VALUES (1, 21, NULL)")
+            Try
+                Assert.Equal("1;", SemNsu(maria.Pede(9, "0", Digitos, "1", "99887766")))
+            Finally
+                Banco.Executa("DELETE FROM cti_permissao_ddd")
+            End Try
             Assert.NotNull(maria.Estado(33))
             Assert.Equal("ok", Central("atende 99887766"))
             Assert.NotNull(maria.Estado(130))
