@@ -512,7 +512,10 @@ Partial Public Class clsDraravo
         Dim IAsn As New ASN
 
         IAsn.EXTERNO = Nothing
-        IAsn.CONTEUDO = IAsn.FromHex("0A 01 02")
+        IAsn.TIPO = ASN.BER_UNIV_CODE.INTEGER_TAG_CODE
+        IAsn.TAG = 10
+        IAsn.VALOR = Status
+        IAsn.CONTEUDO = IAsn.BER
         IAsn.TAG = 48
 
         lRose.CHOICE = ROSE.ENUM_CHOICE.invoke
@@ -764,7 +767,7 @@ Partial Public Class clsDraravo
 230:        End If
 
 240:    End If
-250:    Do While Pos <= colByte.Count - 2
+250:    Do While colByte.Count > 3 And Pos <= colByte.Count - 2
 
 260:        If colByte(2) = 161 Then
 
