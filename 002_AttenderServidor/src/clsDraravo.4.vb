@@ -311,7 +311,7 @@ Partial Public Class clsDraravo
             objCTI = LocalizaDisp(Num(established.establishedConnection.StaticID.VALOR))
             If Not IsNothing(objCTI) Then
                 If established.Cause = "transfer" Or established.Cause = "newCall" Then
-                    If objCTI.CodGrupo >= 0 And objCTI.CodAgente >= 0 And Not disp.TransferenciaAtendimento And objCTI.categoria = ReqDeviceCategoryAsnEnum.STATION Then
+                    If objCTI.CodGrupo > 0 And objCTI.CodAgente > 0 And Not disp.TransferenciaAtendimento And objCTI.categoria = ReqDeviceCategoryAsnEnum.STATION Then
                         disp.CodGrupo = objCTI.CodGrupo
                         disp.CodAgente = objCTI.CodAgente
 
