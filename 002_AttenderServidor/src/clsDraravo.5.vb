@@ -94,10 +94,12 @@ Partial Public Class clsDraravo
                                 ' In the station case disp2 is looked up again by the calling
                                 ' device, not the originating device.
                                 disp2 = LocalizaDisp(CStr(originated.callingDevice.VALOR))
-                                disp2.CodAgenteChamadaAtiva = disp.CodAgente
-                                disp2.CodGrupoChamadaAtiva = disp.CodGrupo
-                                disp2.AssinanteExterno = originated.calledDevice.VALOR
-                                disp2.NumChamadaAtiva = objData.IncluiRegistroChamadaAtiva(disp2.AssinanteExterno, disp2.CodAgenteChamadaAtiva, disp2.CodGrupoChamadaAtiva, disp2.origem, 0)
+                                If Not IsNothing(disp2) Then
+                                    disp2.CodAgenteChamadaAtiva = disp.CodAgente
+                                    disp2.CodGrupoChamadaAtiva = disp.CodGrupo
+                                    disp2.AssinanteExterno = originated.calledDevice.VALOR
+                                    disp2.NumChamadaAtiva = objData.IncluiRegistroChamadaAtiva(disp2.AssinanteExterno, disp2.CodAgenteChamadaAtiva, disp2.CodGrupoChamadaAtiva, disp2.origem, 0)
+                                End If
 
                         End Select
                     End If
@@ -365,11 +367,11 @@ Partial Public Class clsDraravo
                     If (disp1.categoria = ReqDeviceCategoryAsnEnum.RAMAL_FILA) Or ((disp1.deviceType = DeviceTypeCallazo.Grupo) And (disp1.categoria = ReqDeviceCategoryAsnEnum.ROUTEINGDEVICE)) Then
                         disp.estado = EstadoRamal.QUEUED
                     End If
-                End If
-                If (disp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE) Then
-                    disp1.networkInterfaceDestino = disp.ramal
-                Else
-                    disp1.networkInterfaceDestino = ""
+                    If (disp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE) Then
+                        disp1.networkInterfaceDestino = disp.ramal
+                    Else
+                        disp1.networkInterfaceDestino = ""
+                    End If
                 End If
             Else
                 If disp.networkInterfaceDestino <> "" Then
