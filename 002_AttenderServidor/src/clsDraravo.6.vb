@@ -687,21 +687,21 @@ Partial Public Class clsDraravo
                     ASN_2.BER = ASN_2.EXTERNO
                 End If
 
-                ' Both devices carry &H63. The first goes to divertingDevice, and a second &H63
+                ' The first &H63 goes to divertingDevice. A following &H62, or a second &H63,
                 ' goes to newDestination only if it follows directly.
                 If ASN_2.TAG = &H63 Then 'divertintDevice
                     ldivertingDevice.BER = ASN_2.CONTEUDO
                     ASN_2.BER = ASN_2.EXTERNO
                 End If
 
-                If ASN_2.TAG = &H63 Then 'NewDestination
+                If ASN_2.TAG = &H62 OrElse ASN_2.TAG = &H63 Then 'NewDestination
                     lnewDestination.BER = ASN_2.CONTEUDO
                     ASN_2.BER = ASN_2.EXTERNO
                 End If
 
-                ' Exactly one element is skipped when the next tag is not &H4E. If two elements
-                ' come before it, the state is not read.
-                If ASN_2.TAG <> &H4E Then
+                ' Exactly one element is skipped when the next tag is neither &H4E nor the cause.
+                ' If two elements come before it, the state is not read.
+                If ASN_2.TAG <> &H4E AndAlso ASN_2.TAG <> &HA Then
                     ASN_2.BER = ASN_2.EXTERNO
                 End If
 
@@ -797,10 +797,10 @@ Partial Public Class clsDraravo
                     ASN_3.TIPO = ASN.BER_UNIV_CODE.INTEGER_TAG_CODE
                     SpecificInfo.TryGetValue(CType(ASN_3.VALOR, Integer), llocalConnectionState)
                 End If
+                ASN_2.BER = ASN_2.CONTEUDO
             End If
-            ' This loop walks ASN_2, the outer level, so the cause is sought among elements after
-            ' the whole &H30 sequence rather than inside it. It also runs when the first tag was
-            ' not &H30.
+            ' This loop walks the elements inside the &H30 sequence to find the cause. It also
+            ' runs when the first tag was not &H30, walking the outer level.
             Do While ASN_2.EXTERNO.Length > 0 And ASN_2.TAG <> &HA
                 ASN_2.BER = ASN_2.EXTERNO
             Loop
