@@ -511,11 +511,10 @@ Partial Public Class clsDraravo
                     lretrievingDevice.BER = ASN1.CONTEUDO
                     ASN1.BER = ASN1.EXTERNO
                 End If
-                ' Skips exactly one element that is not tag 78, so one unrecognised element may
-                ' sit between the device and the state. If that element is the tag 10 cause, it is
-                ' passed over here. The loop below then finds a cause only if another tag 10
-                ' follows.
-                If ASN1.TAG <> 78 Then ASN1.BER = ASN1.EXTERNO
+                ' Skips exactly one element that is neither tag 78 nor tag 10, so one unrecognised
+                ' element may sit between the device and the state. A tag 10 cause in that
+                ' position is left for the loop below.
+                If ASN1.TAG <> 78 And ASN1.TAG <> 10 Then ASN1.BER = ASN1.EXTERNO
                 If ASN1.TAG = 78 Then
                     ASN1.TIPO = ASN.BER_UNIV_CODE.INTEGER_TAG_CODE
                     ' Any code outside 0 to 6 throws KeyNotFoundException, because the value is
@@ -620,9 +619,9 @@ Partial Public Class clsDraravo
                     lcallsInFront = ASN1.VALOR
                     ASN1.BER = ASN1.EXTERNO
                 End If
-                ' Skips exactly one element that is not tag 78, after the optional counters. A tag
-                ' 10 cause in that position is passed over, as in retrieved.
-                If ASN1.TAG <> 78 Then ASN1.BER = ASN1.EXTERNO
+                ' Skips exactly one element that is neither tag 78 nor tag 10, after the optional
+                ' counters. A tag 10 cause in that position is left for the loop below, as in retrieved.
+                If ASN1.TAG <> 78 And ASN1.TAG <> 10 Then ASN1.BER = ASN1.EXTERNO
                 If ASN1.TAG = 78 Then
                     ASN1.TIPO = ASN.BER_UNIV_CODE.INTEGER_TAG_CODE
                     ' Any code outside 0 to 6 throws KeyNotFoundException, because the value is
