@@ -115,9 +115,10 @@ Partial Public Class clsDraravo
                         ' 160 is 0xA0, context-specific constructed [0]. Its content is parsed as
                         ' a ConnectionId.
                         If Tasn.TAG = 160 Then
-                            ' Temp is a single ConnectionId reused for every entry. Its Call and
-                            ' StaticID value are therefore copied into a fresh ConnectionList
-                            ' before the next pass overwrites them.
+                            ' Temp is given a fresh ConnectionId for every entry, so an entry
+                            ' never shows values from the one before it. Its Call and StaticID
+                            ' value are copied into a fresh ConnectionList.
+                            Temp = New ConnectionId
                             Temp.BER = Tasn.CONTEUDO
                             Dim Temp2 As New ConnectionList
                             Temp2.CallId = Temp.Call
@@ -370,7 +371,7 @@ Partial Public Class clsDraravo
                     conteudo.BER = conteudo.EXTERNO
                 End If
                 If conteudo.TAG = 48 Then
-                    logmPortNumber.BER = conteudo.BER
+                    logmPortNumber.BER = conteudo.CONTEUDO
                 End If
 
             End If
@@ -551,13 +552,18 @@ Partial Public Class clsDraravo
                         End If
 
                     Case 1
-                        ASN.EXTERNO = Nothing
-                        ASN.VALOR = lDynamicID
-                        ASN.TIPO = ASN.BER_UNIV_CODE.OCTETSTRING_TAG_CODE
+                        Dim Dyn As New ASN
+                        Dyn.EXTERNO = Nothing
+                        Dyn.VALOR = lDynamicID
+                        Dyn.TIPO = ASN.BER_UNIV_CODE.OCTETSTRING_TAG_CODE
 
-                        ASN.TAG = 131
+                        Dyn.TAG = 131
 
-                        ASN.EXTERNO = ASN.BER
+                        If Trim(lCall) = "" Then
+                            ASN.BER = Dyn.BER
+                        Else
+                            ASN.EXTERNO = Dyn.BER
+                        End If
 
                 End Select
                 ' Everything built so far becomes the content of one element, which is then
@@ -589,7 +595,7 @@ Partial Public Class clsDraravo
                 If ASN.TAG <> &H30 Then
                     limplicit = ASN2.CODE
                 End If
-                ' A leading 130 (call number) is optional. After it, 128 selects the static device
+                ' A leading 130 (call number) is optional. After it, 128 or 129 selects the static device
                 ' and 131 an octet-string dynamic ID. Any other tag leaves CHOICE and both IDs
                 ' unchanged.
                 If ASN.TAG = 107 Then
@@ -600,7 +606,7 @@ Partial Public Class clsDraravo
                         ASN.BER = ASN.EXTERNO
                     End If
 
-                    If ASN.TAG = 128 Then
+                    If ASN.TAG = 128 Or ASN.TAG = 129 Then
                         lChoice = ENUM_CHOICE.staticID
                         lStaticID.BER = ASN.BER
                     ElseIf ASN.TAG = 131 Then
