@@ -197,11 +197,10 @@ Partial Public Class clsDraravo
                                 Case clsDraravo.DeviceTypeCallazo.RamalVoip, clsDraravo.DeviceTypeCallazo.TroncoGSM
                                     dp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE
                                 Case clsDraravo.DeviceTypeCallazo.Ramal
-                                    ' Ramal maps to OTHER7 here but to NETWORKINTERFACE in
-                                    ' ConectadoCentral; OTHER7 is not a category
-                                    ' LocalizaMonitoStart picks, so such devices get no monitor
-                                    ' start from this path.
-                                    dp.categoria = ReqDeviceCategoryAsnEnum.OTHER7
+                                    ' Ramal maps to NETWORKINTERFACE here as in
+                                    ' ConectadoCentral, so LocalizaMonitoStart picks such
+                                    ' devices for a monitor start.
+                                    dp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE
                                 Case clsDraravo.DeviceTypeCallazo.TroncoAnalógico
                                     dp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE
                             End Select
@@ -227,6 +226,11 @@ Partial Public Class clsDraravo
                             Call EnviaMonitor(RamalIndex)
                         End If
                     End If
+                    If RamalIndex.crossref = "" Then
+                        RamalIndex.crossref = "00 00"
+                        RamalIndex.estado = EstadoRamal.NORMAL
+                        Call EnviaMonitor(RamalIndex)
+                    End If
                     RamalIndex = LocalizaMonitoStart()
                 Loop
             End If
@@ -240,6 +244,7 @@ Partial Public Class clsDraravo
         Do
             Dim tcpClient As New TcpClient()
             If Not IsNothing(Sock) Then
+                Sock.Close()
                 Sock = Nothing
                 GC.Collect()
             End If
@@ -321,7 +326,7 @@ Partial Public Class clsDraravo
             End If
         Loop
 
-        If Resultado.opcode = 51 Then
+        If Not IsNothing(Resultado) AndAlso Resultado.opcode = 51 Then
             Dim Vetor As Collection = SetCallazoFeatureResult(Resultado.result)
             Dim dev As clsDraravo.DeviceCallazo
             Dim dp As clsDispositivo
@@ -370,6 +375,10 @@ Partial Public Class clsDraravo
                         RamalIndex.crossref = MonitorStartResult(Resultado.result)
                         RamalIndex.estado = EstadoRamal.NORMAL
                         EnviaMonitor(RamalIndex)
+                    Else
+                        RamalIndex.crossref = "00 00"
+                        RamalIndex.estado = EstadoRamal.NORMAL
+                        EnviaMonitor(RamalIndex)
                     End If
                 Else
                     ' A non-empty crossref is set even without a reply, so LocalizaMonitoStart
@@ -404,7 +413,7 @@ Partial Public Class clsDraravo
     Public obj As Object
 
     Public Sub New()
-        ' Split keeps any spaces around the commas, and each entry is used as split.
+        ' Split keeps any spaces around the commas; entries are trimmed where they are compared.
         RamalFila = Parametros.DraravoRamalFila.Split(",")
         QtdeFila = Parametros.QtdeFila
         GravaLog = Parametros.GravarLogEventos
@@ -508,9 +517,9 @@ Partial Public Class clsDraravo
         For Each Ramal As String In RamalFila
             Dim qtde As Integer = 0
             For Each disp As clsDispositivo In colDispositivo
-                ' destino is compared with the entry exactly as split from the parameter, without
+                ' destino is compared with the entry as split from the parameter, after
                 ' trimming.
-                If disp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE And disp.estado = EstadoRamal.QUEUED And disp.destino = Ramal Then
+                If disp.categoria = ReqDeviceCategoryAsnEnum.NETWORKINTERFACE And disp.estado = EstadoRamal.QUEUED And disp.destino = Ramal.Trim Then
                     qtde = qtde + 1
                 End If
             Next
