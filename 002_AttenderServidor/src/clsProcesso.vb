@@ -565,10 +565,10 @@ Public Class clsProcesso
                     strPacote = strPacote & 0 & ";" & Chr(7)
                 End If
             Else
-                EnviaPacoteChat(Me.Apelido, colPacote(4), objProc.Socket)
+                If Not IsNothing(objProc) Then EnviaPacoteChat(Me.Apelido, colPacote(4), objProc.Socket)
                 strPacote = Chr(3) & "8;"
                 strPacote = strPacote & colPacote(2) & ";"
-                strPacote = strPacote & 1 & ";" & Chr(7)
+                strPacote = strPacote & IIf(IsNothing(objProc), 0, 1) & ";" & Chr(7)
             End If
             EnviaPacote(strPacote)
         Catch ex As Exception
@@ -645,7 +645,7 @@ Public Class clsProcesso
                         If Mid(colPacote(4), 2, 1) = 5 And strDisc.Trim.Length < 7 Then
 
                             If strDisc.Trim.Length = 1 Then strDisc = "0"
-                            Dim Ring As Date = "23:59:59 01/01/2020"
+                            Dim Ring As Date = Date.MaxValue
                             Dim Rdg As clsDispositivo = Nothing
                             For Each Dv As clsDispositivo In colDispositivo
                                 If Val(strDisc) = 0 Then
@@ -1041,16 +1041,20 @@ Public Class clsProcesso
         Dim db As clsData
         Try
 
+            If EstadoAgente = ictiEstadoAgente.AgentePausaDesligada Then
+                TempoPausaDesligada += (Now - HoraEstadoAgente)
+            ElseIf EstadoAgente = ictiEstadoAgente.AgentePausaEventual Then
+                TempoPausaEventual += (Now - HoraEstadoAgente)
+            ElseIf EstadoAgente = ictiEstadoAgente.AgentePausaProdutiva Then
+                TempoPausaProdutiva += (Now - HoraEstadoAgente)
+            End If
             Me.EstadoAgente = udtNovoEstado
             If EstadoAgente = ictiEstadoAgente.AgentePausaDesligada Then
                 NroPausaDesligada = NroPausaDesligada + 1
-                TempoPausaDesligada += (Now - HoraEstadoAgente)
             ElseIf EstadoAgente = ictiEstadoAgente.AgentePausaEventual Then
                 NroPausaEventual = NroPausaEventual + 1
-                TempoPausaEventual += (Now - HoraEstadoAgente)
             ElseIf EstadoAgente = ictiEstadoAgente.AgentePausaProdutiva Then
                 NroPausaProdutiva = NroPausaProdutiva + 1
-                TempoPausaProdutiva += (Now - HoraEstadoAgente)
             End If
             db = New clsData
             db.IncluiRegistroEstadoAgente(Me.CodAgente, Me.CodGrupo, Me.HoraEstadoString, Me.EstadoAgente, lngMotivoPausaProdutiva, Me.StatusRamal, Me.Ativo, Me.Receptivo, Me.ReceptivoPrioritario)
@@ -1260,6 +1264,7 @@ Public Class clsProcesso
                     End If
                 End If
             Next
+            If IsNothing(Dv) OrElse Dv.categoria <> ReqDeviceCategoryAsnEnum.STATION OrElse Dv.ramal <> Ramal.Trim Then Return ictiEstadoRamal.ictiLIN_ENTR
             Select Case Dv.estado
                 Case AttenderServidor.EstadoRamal.NORMAL
                     Return ictiEstadoRamal.ictiLIN_LIVR

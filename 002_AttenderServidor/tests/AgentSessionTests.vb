@@ -98,6 +98,7 @@ Public Class AgentSessionTests
             joao.Entra("joao", "202")
             Assert.Equal("1;", SemNsu(maria.Pede(8, "joao", "bom dia", "")))
             Assert.NotNull(joao.Espera("0;8;maria;bom dia;"))
+            Assert.Equal("0;", SemNsu(maria.Pede(8, "ninguem", "bom dia", "")))
         End Using
     End Sub
 
