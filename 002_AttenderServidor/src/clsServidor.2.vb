@@ -201,7 +201,7 @@ Partial Public Class clsServidor
                             objtmp = colProcesso(cont2)
                             ' This matches on CodAgente alone, with no group or receptive flag
                             ' involved.
-                            If objtmp.CodAgente = Val(Trim(daRamo.Item("ValorRoteamento"))) And _
+                            If Not IsNothing(objtmp) AndAlso objtmp.CodAgente = Val(Trim(daRamo.Item("ValorRoteamento"))) And _
                                     (objtmp.StatusRamal = ictiEstadoRamal.ictiLIN_INTE) And _
                                     (objtmp.EstadoAgente = ictiEstadoAgente.AgentePausaDesligada) And _
                                     objtmp.TipoProcesso = ictiTipoProcesso.ProcessoAgente And _
@@ -216,6 +216,7 @@ Partial Public Class clsServidor
                         Next
 
                         If Not IsNothing(objAgenteEspecifico) Then
+                            objAgenteEspecifico.HoraSelecionado = Now
                             objRetorno = objAgenteEspecifico
 
                             iRetorno = 2
@@ -240,9 +241,9 @@ Partial Public Class clsServidor
                                     ' strRamal keeps the untrimmed value, while the comparison
                                     ' above used the trimmed one.
                                     strRamal = daRamo.Item("ValorRoteamento").ToString
-                                    ' The loop goes on after this, so a later pass may replace
-                                    ' strRamal and the result.
+                                    ' Routing ends here with this extension as the result.
                                     iRetorno = 3
+                                    Exit While
 
                                 ElseIf iOrd = 0 Then
                                     Exit While
@@ -316,7 +317,7 @@ continueloop1:
                                             Exit For
                                         End If
                                     Next i5
-                                    If estadoRamal = ictiEstadoRamal.ictiLIN_COEX Then
+                                    If i5 < colDispositivo.Count AndAlso estadoRamal = ictiEstadoRamal.ictiLIN_COEX Then
                                         strRamal = vRamal
                                         ' The entry after the chosen one is stored, wrapping to
                                         ' the first after the last.
