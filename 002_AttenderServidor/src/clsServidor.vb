@@ -309,7 +309,7 @@ Partial Public Class clsServidor
                     codservico = CInt(Servico("CodServico").ToString)
                     StatusFilaDeEspera(CStr(codservico), varAux, i)
                     If processo.Apelido <> "" Then
-                        processo.EnviaPacoteFilaEspera(varAux, codservico, codservico)
+                        processo.EnviaPacoteFilaEspera(varAux, i, codservico)
                     End If
                 Next
             End If
@@ -334,16 +334,16 @@ Partial Public Class clsServidor
                         tmpColServico.Add(codservico.ToString, codservico.ToString)
                     End If
                 Next
-                For Each codservico In tmpColServico
-                    StatusFilaDeEspera(CStr(codservico), varAux, i)
-                    ' eqp sums the queue counts over all of the collected services, and varAux2
-                    ' keeps the largest second value returned.
-                    eqp = eqp + varAux
-                    If varAux2 < i Then
-                        varAux2 = i
-                    End If
-                Next
             End If
+            For Each codservico In tmpColServico
+                StatusFilaDeEspera(CStr(codservico), varAux, i)
+                ' eqp sums the queue counts over all of the collected services, and varAux2
+                ' keeps the largest second value returned.
+                eqp = eqp + varAux
+                If varAux2 < i Then
+                    varAux2 = i
+                End If
+            Next
 
             processo.EnviaPacoteFilaEspera(eqp, varAux2, 0)
             eqp = 0

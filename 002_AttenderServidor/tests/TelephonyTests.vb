@@ -202,7 +202,10 @@ Public Class TelephonyTests
 
     <Fact>
     Public Sub CallWaitingWithNoFreeAgentIsCountedAndAbandoned()
-        Using maria As New Agente
+        Using maria As New Agente, supervisor As New Agente
+            supervisor.Entra("joao", "202", tipo:="1")
+            ' a supervisor's figures per service: waiting calls, longest wait in seconds, service
+            Assert.NotNull(supervisor.Espera("0;6;0;0;1;", 10))
             maria.Entra("maria", "201")   ' still in the login pause: not distributable
             Dim antes As Long = CLng(Banco.Executa("SELECT IFNULL(MAX(NumChamada), 0) FROM cti_chamada"))
             Central("fila " & FORA & " 4000")
