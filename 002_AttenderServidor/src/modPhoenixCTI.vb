@@ -32,7 +32,7 @@ Module modPhoenixCTI
             Dim sSuperRamal As String
             gIntervencaoSupervisor = ""
             For Each sSuperRamal In Supervisor_Ramal
-                If InStr(sSuperRamal, sRamal & ";3") = 0 Then
+                If sSuperRamal <> "" And InStr(sSuperRamal, sRamal & ";3") = 0 Then
                     gIntervencaoSupervisor = gIntervencaoSupervisor & sSuperRamal & "|"
                 End If
 
@@ -323,8 +323,9 @@ Module modPhoenixCTI
             listenList.Add(ListenSocketServico)
             Socket.Select(listenList, Nothing, Nothing, 5000)
             For Each Mysocket As Socket In listenList
-                Dim ClientSocket As Socket = Mysocket.Accept
-                ClientSocket.Send(PacoteMonitorEstadoRamal)
+                Using ClientSocket As Socket = Mysocket.Accept
+                    ClientSocket.Send(PacoteMonitorEstadoRamal)
+                End Using
             Next
         Catch ex As Exception
             Dim Log As New clsLog
@@ -379,6 +380,7 @@ Module modPhoenixCTI
     Sub RecebePacoteURA()
         Dim Buffer As [Byte]()
         If colURA.Count > 50 Then
+            CType(colURA(1), Socket).Close()
             colURA.Remove(1)
         End If
 
@@ -487,9 +489,11 @@ Module modPhoenixCTI
                             MySocket.Send(Encoding.Default.GetBytes(Retorno))
                         End Try
                     Else
+                        MySocket.Close()
                         colURA.Remove(MySocket.GetHashCode.ToString())
                     End If
                 Catch ex As Exception
+                    MySocket.Close()
                     colURA.Remove(MySocket.GetHashCode.ToString())
                 End Try
             Next
@@ -714,6 +718,7 @@ Module modPhoenixCTI
             EnviarPacoteMonitor(41, processo.Apelido)
         End If
         colProcesso.Remove(s.GetHashCode().ToString())
+        s.Close()
 
 
     End Sub
@@ -738,6 +743,7 @@ Module modPhoenixCTI
         strUdpResposta = strUdpResposta & PROCESSO.HoraEstadoAgente & vbCrLf
 
         If strUdpResposta2 <> strUdpResposta Then
+            strUdpResposta2 = strUdpResposta
             EnviarPacoteMonitor(4, strUdpResposta)
         End If
     End Sub
