@@ -45,11 +45,12 @@ Public Class frmWebAgenda
     End Sub
 
     ''' <summary>
-    ''' Matches NomeTela exactly and case-sensitively. For these three screens the close is
+    ''' Matches NomeTela exactly and case-sensitively. For these three screens a user close is
     ''' cancelled and the form hidden. For lost calls and agenda the main form then rechecks them.
     ''' Any other screen closes normally.
     ''' </summary>
     Private Sub frmWebAgenda_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If e.CloseReason <> CloseReason.UserClosing Then Exit Sub
         If NomeTela = "powerdialing" Then
             Me.Hide()
             e.Cancel = True
@@ -88,14 +89,14 @@ Public Class frmWebAgenda
     End Property
 
     ''' <summary>
-    ''' Query fragment starting with "&amp;", so it must follow an existing query string. Values go
-    ''' in as they are. PA is "PAUSA" or empty and BP is 1 or 0, e.g.
+    ''' Query fragment starting with "&amp;", so it must follow an existing query string. AP, ER
+    ''' and PH are URL-encoded. PA is "PAUSA" or empty and BP is 1 or 0, e.g.
     ''' "&amp;CG=5&amp;CA=12&amp;...&amp;PA=&amp;...&amp;BP=0...".
     ''' </summary>
     Public Function GetParUrl(ByVal Parametros As clsParametros) As String
         GetParUrl = "&CG=" & varCliente.CodGrupo & _
                     "&CA=" & varCliente.CodAgente & _
-                    "&AP=" & varCliente.Apelido & _
+                    "&AP=" & Uri.EscapeDataString(varCliente.Apelido & "") & _
                     "&PP=" & Parametros.PortaIntegracao & _
                     "&RA=" & Parametros.Ramal & _
                     "&LE=" & Parametros.LinhaExterna & _
@@ -103,10 +104,10 @@ Public Class frmWebAgenda
                     "&PS=" & Parametros.PortaPhoenixServer & _
                     "&IP=" & varCliente.IPCliente & _
                     "&PA=" & IIf(varCliente.PausaProdutiva, "PAUSA", "") & _
-                    "&ER=" & frmPrincipal.lblMensagem.Text & _
+                    "&ER=" & Uri.EscapeDataString(frmPrincipal.lblMensagem.Text & "") & _
                     "&BP=" & IIf(Parametros.AgentePausa, 1, 0) & _
                     "&VC=" & Application.ProductVersion & _
-                    "&PH=" & Application.StartupPath
+                    "&PH=" & Uri.EscapeDataString(Application.StartupPath & "")
     End Function
 
     Private Sub frmWebAgenda_MinimumSizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MinimumSizeChanged
