@@ -26,14 +26,14 @@ Public Class frmWebPerdas
     ''' <summary>
     ''' WindowState 0 is FormWindowState.Normal and is reapplied on every activation.
     ''' </summary>
-    Private Sub frmModuloWeb_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmWebPerdas_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         '********************************************************************************
         'Propósito: Bloqueia movimento da janela
         '********************************************************************************
         Me.WindowState = 0
     End Sub
 
-    Private Sub frmModuloWeb_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmWebPerdas_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         '********************************************************************************
         'Propósito: Impede que a tela seja fechada, apenas ocultando-a.
         '********************************************************************************
@@ -57,7 +57,7 @@ Public Class frmWebPerdas
     ''' KeyPreview is not set on this form, so this runs only when the form itself, not the browser,
     ''' has focus.
     ''' </summary>
-    Private Sub frmModuloWeb_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
+    Private Sub frmWebPerdas_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         '********************************************************************************
         'Propósito: Ao pressionar ENTER libera o CLIENT
         '********************************************************************************
@@ -105,7 +105,7 @@ Public Class frmWebPerdas
     ''' <summary>
     ''' Any MinimumSize change returns the form to Normal and hides it.
     ''' </summary>
-    Private Sub frmModuloWeb_MinimumSizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MinimumSizeChanged
+    Private Sub frmWebPerdas_MinimumSizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MinimumSizeChanged
         '********************************************************************************
         'Propósito: Volta o tamanho minímo para o tamanho original quando o MINIMUM SIZE
         'é alterado. Esta situação ocorre quando um MODAL é disparado
