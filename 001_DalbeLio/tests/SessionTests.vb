@@ -370,8 +370,12 @@ Public Class DesktopJobTests
         Dim antes() As Object = NaTela(Function() limites.Select(Function(n) Campo(n).GetValue(Principal())).ToArray())
         LigaModuloWeb()
         Try
-            ' asked now rather than within the minute
-            NaTela(Sub() Campo("TempoGravacao").SetValue(Principal(), ""))
+            ' asked now rather than within the minute; a count an earlier test left on the badge is
+            ' hidden first, so the wait below is for this answer
+            NaTela(Sub()
+                       Principal().lblAgenda.Visible = False
+                       Campo("TempoGravacao").SetValue(Principal(), "")
+                   End Sub)
             ' maria's two agenda entries come with the settings
             Assert.True(Aguarda(Function() NaTela(Function() Principal().lblAgenda.Visible And Principal().lblAgenda.Text = "2"), 10))
             Servidor.Envia("0;2;129;1133334444;201;;1133334444;Atendimento;0;91;")
