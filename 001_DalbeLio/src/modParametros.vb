@@ -196,8 +196,7 @@ Module modParametros
             PARAMETROS_MSG_Confparametros = "Confirma gravação de novos parâmetros?"
             PARAMETROS_MSG_Confarqaudio = "Arquivo de áudio é válido !!"
         Else
-            ' Idomapausa repeats this region list. Edit both together so the pause dialog and this
-            ' screen change language for the same regions.
+            ' These regions get Spanish texts; the pause dialog shows English for them.
             If ct1 = "CL" Or _
                 ct1 = "AR" Or _
                 ct1 = "CO" Or _
@@ -296,8 +295,8 @@ Module modParametros
                 PARAMETROS_MSG_Confparametros = "Confirma el registro de nuevos parámetros?"
                 PARAMETROS_MSG_Confarqaudio = "Archivo de audio es válido!"
             Else
-                ' Any region not matched above lands here. So unlike Idomapausa, this method
-                ' always assigns every field that the other branches set, whatever the region.
+                ' Any region not matched above lands here, so every field that the other branches
+                ' set is assigned whatever the region.
                 PARAMETROS_TITULO = "PARÂMETROS LanmeZo CLIENTE"
                 PARAMETROS_ROT_Parametros = "Parameters LanmeZo Cliente"
                 ' Empty here as well, as in the Spanish branch.
