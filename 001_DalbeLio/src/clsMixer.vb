@@ -452,12 +452,8 @@ Public Class clsMixer
                 Componente = "passo 3"
 
                 If AtivarLOG Then LogStep("Log Ativo [salvando cópia wav]: " & Application.StartupPath & "\" & strNovoArquivoGravacao & ".wav", Nothing)
-                ' A nonzero Linux value copies to the local folder as it is, too.
-                If Linux Then
-                    FileCopy(Application.StartupPath & "\" & strNovoArquivoGravacao & ".mp3", VerificaPastaGravacao(CaminhoGravacaoAudio, True) & strNovoArquivoGravacao & ".mp3")
-                Else
-                    FileCopy(Application.StartupPath & "\" & strNovoArquivoGravacao & ".mp3", VerificaPastaGravacao(CaminhoGravacaoAudio, True) & strNovoArquivoGravacao & ".mp3")
-                End If
+                ' The local folder is used as it is, also with a nonzero Linux value.
+                FileCopy(Application.StartupPath & "\" & strNovoArquivoGravacao & ".mp3", VerificaPastaGravacao(CaminhoGravacaoAudio, True) & strNovoArquivoGravacao & ".mp3")
 
                 ' The wav is deleted only after the mp3 has been copied to the local month folder.
                 ' A failed copy therefore keeps the wav.

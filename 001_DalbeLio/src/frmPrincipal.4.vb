@@ -68,19 +68,11 @@ Partial Public Class frmPrincipal
                 Me.Enabled = True
                 varCliente.GravacaoHabilitada = Me.get_FileSize(arq_mp3) ' GravacaoHabilitada recebe o tamanho do arquivo mp3 antes da movimentação
                 If AtivarLOG Then
-                    If Parametros.Linux Then
-                        LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => " & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)
-                    Else
-                        LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => " & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)
-                    End If
+                    LogStep(Parametros.Ramal & " => " & "passo 2: " & arq_mp3 & " => " & arq_dst & "Ligacoes\" & strArqGravacao & ".mp3", Nothing)
                 End If
 
-                If Parametros.Linux Then
-                    ' When the server runs Linux, the shared folder path is used as it is.
-                    FileCopy(arq_mp3, arq_dst & "Ligacoes\" & strArqGravacao & ".mp3")
-                Else
-                    FileCopy(arq_mp3, arq_dst & "Ligacoes\" & strArqGravacao & ".mp3")
-                End If
+                ' The shared folder path is used as it is, also when the server runs Linux.
+                FileCopy(arq_mp3, arq_dst & "Ligacoes\" & strArqGravacao & ".mp3")
                 Try
                     If AtivarLOG Then
                         LogStep(Parametros.Ramal & " => " & "passo 3 [ARQUIVO WAV NÃO EXCLUIDO LOG ATIVO]: " & arq_wav, Nothing)
